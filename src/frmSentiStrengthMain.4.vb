@@ -1,0 +1,4 @@
+Partial Public Class frmSentiStrengthMain
+    Inherits System.Windows.Forms.Form
+
+End Class

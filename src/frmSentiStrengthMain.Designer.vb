@@ -1,0 +1,53 @@
+Partial Class frmSentiStrengthMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuReportLogicInSentimentResults As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportSentimentStrengthClassifications As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportTranslation As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportTags As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportTextConvertedFromTags As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportAccuracy As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem18 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUseMultiplePunctuationExclamationMarks As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuUseIdiomLookupTable As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReportClassificationRationale As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem27 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuLogResults As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem28 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTestEmotionDictionaryWeights As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuReloadEmotionLookupTables As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuOptimiseEmotionDictionaryWeights As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuRun10foldCrossValidation As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem29 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuOptimisationOptions As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSelectNewSentimentStrengthDictionary As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuEmotionWordFreq As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSaveUsedWordsListInSentimentTable As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuRun10foldCrossValidationForEachOption As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSetNumberOfFolds As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuExportForDataMining As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuKrippendorffAlpha As System.Windows.Forms.MenuItem
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents mnuFindIntegerListMidpoint As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFindNumberCategoryListMidpoint As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFindOptimalProbsForCategoryList As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFindOptimalProbsForCategoryListPickCols As System.Windows.Forms.MenuItem
+    Friend WithEvents lblInstructions As System.Windows.Forms.Label
+    Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuVisitWebSite As System.Windows.Forms.MenuItem
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents llbLIWC As System.Windows.Forms.LinkLabel
+    Friend WithEvents lblDevelopmentVersion As System.Windows.Forms.Label
+    Friend WithEvents mnuTest As System.Windows.Forms.MenuItem
+    Friend WithEvents cmdQuickTest As System.Windows.Forms.Button
+    Friend WithEvents mnuMaxWordsForNegative As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuIgnoreBoosterWordsAfterNegatives As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuFindOptimalProbsForCategoryListMain As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem7 As System.Windows.Forms.MenuItem
+End Class
