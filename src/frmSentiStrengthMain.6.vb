@@ -651,5 +651,31 @@ Partial Public Class frmSentiStrengthMain
 
     End Sub
 
+    Public Function s_ListColumnHeaders(ByRef sFileName As String, ByVal iHeaderLine As Integer) As String
+        ' The fields of line iHeaderLine (0 = first) of a tab-delimited file, numbered from 1.
+        Dim sLine As String = Nothing
+        Dim srIn As New System.IO.StreamReader(sFileName)
+        For i As Integer = 0 To iHeaderLine
+            sLine = srIn.ReadLine
+        Next
+        srIn.Close()
+        If sLine Is Nothing Then Return ""
+        Dim sHeaders() As String = sLine.Split(CChar(vbTab))
+        Dim sList As String = ""
+        For i As Integer = 0 To UBound(sHeaders)
+            sList &= CStr(i + 1) & " " & sHeaders(i) & vbCrLf
+        Next
+        Return sList
+    End Function
+
+    Public Function s_SentiType(ByVal iOutputType As Integer) As String
+        Select Case iOutputType
+            Case igSCALE : Return "Scale"
+            Case igTRINARY : Return "Trinary"
+            Case igBINARY : Return "Binary"
+            Case Else : Return "Dual"
+        End Select
+    End Function
+
 #End Region
 End Class

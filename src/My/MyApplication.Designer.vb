@@ -6,6 +6,10 @@ Namespace My
             MyBase.New()
         End Sub
 
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.SentiStrength.frmSentiStrengthMain
+        End Sub
+
     End Class
 
 End Namespace
