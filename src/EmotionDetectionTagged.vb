@@ -45,6 +45,15 @@ Module EmotionDetectionTagged
     Public igIdiomCount As Integer
     Public igIdiomMax As Integer
 
+    Public sgSlangWord() As String
+    Public sgSlangStandardEnglish() As String
+    Public igSlangWordCount As Integer
+    Public igSlangWordMax As Integer
+
+    Public sgCorrectWord() As String
+    Public igCorrectWordCount As Integer
+    Public igCorrectWordMax As Integer
+
     ''' <summary>
     ''' Must end with a backslash, because file names are appended to it with no separator.
     ''' </summary>
@@ -981,7 +990,7 @@ Module EmotionDetectionTagged
                                     ElseIf fWordEmotion(iWordTotal) < -1 AndAlso fWordEmotion(iWordTotal - 1) < -1 Then
                                         If bgAllowMultipleNegativeWordsToIncreaseNegativeEmotion Then
                                             fWordEmotion(iWordTotal) = fWordEmotion(iWordTotal) - 1
-                                            If bgReportClassificationRationale Then sEmotionInterpretation &= "[-1 MultiplePositiveWords]"
+                                            If bgReportClassificationRationale Then sEmotionInterpretation &= "[-1 MultipleNegativeWords]"
                                         End If
                                     End If
                                 End If
@@ -1206,5 +1215,364 @@ Module EmotionDetectionTagged
             MsgBox("Error reading file " & sCorrectSpellingFileName & vbCrLf & ex.Message)
         End Try
     End Sub
+
+    Sub InitialiseIdiomLookupTable(ByVal bOverrideAllLoadedData As Boolean)
+        'Introduction: This procedure loads a list of idioms and associated emotion strengths into global variables
+        'Inputs: Idiom Lookup Table location defined globally, one line a strength followed by its idioms: strength<tab>idiom1<tab>idiom2...
+        'Outputs: Global variables containing the idioms and their strengths
+
+        Static bIdiomLookupTableAlreadyLoaded As Boolean
+
+        Dim sLine As String
+        Dim sTokens() As String
+        Dim reader As System.IO.StreamReader
+        Dim i As Integer
+
+        If bIdiomLookupTableAlreadyLoaded And Not bOverrideAllLoadedData Then
+            Exit Sub
+        End If
+
+        If Not System.IO.File.Exists(sgSentiStrengthFolder & sgIdiomLookupTable) Then
+            MsgBox("Can't find idiom lookup table! Program will close.", , sgIdiomLookupTable)
+            End
+        End If
+
+        ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgIdiomLookupTable, sgSentiStrengthFolder & sgIdiomLookupTable, bgOpenFilesInUTF8)
+
+        igIdiomMax = 1000
+        igIdiomCount = 0
+        ReDim sgIdiom(igIdiomMax)
+        ReDim igIdiomStrength(igIdiomMax)
+
+        reader = New System.IO.StreamReader(sgSentiStrengthFolder & sgIdiomLookupTable)
+        sLine = reader.ReadLine
+        While Not sLine Is Nothing
+            sTokens = sLine.Split(CType(vbTab, Char))
+            For i = 1 To UBound(sTokens)
+                If sTokens(i).Trim <> "" Then
+                    igIdiomCount += 1
+                    If igIdiomCount > igIdiomMax Then
+                        igIdiomMax = igIdiomMax * 2
+                        ReDim Preserve sgIdiom(igIdiomMax)
+                        ReDim Preserve igIdiomStrength(igIdiomMax)
+                    End If
+                    ' Idioms are matched against lowercase text, so they are stored in lowercase.
+                    sgIdiom(igIdiomCount) = sTokens(i).Trim.ToLower
+                    igIdiomStrength(igIdiomCount) = CInt(Val(sTokens(0)))
+                End If
+            Next
+            sLine = reader.ReadLine
+        End While
+        reader.Close()
+        bIdiomLookupTableAlreadyLoaded = True
+    End Sub
+
+    Sub InitialiseSlangLookupTable(ByVal bOverrideAllLoadedData As Boolean)
+        'Introduction: This procedure loads a list of slang words and their standard English into global variables
+        'Inputs: Slang Lookup Table location defined globally, one line a slang word<tab>standard English
+
+        Static bSlangLookupTableAlreadyLoaded As Boolean
+
+        Dim sLine As String
+        Dim sTokens() As String
+        Dim reader As System.IO.StreamReader
+
+        If bSlangLookupTableAlreadyLoaded And Not bOverrideAllLoadedData Then
+            Exit Sub
+        End If
+
+        If Not System.IO.File.Exists(sgSentiStrengthFolder & sgSlangLookupTable) Then
+            MsgBox("Can't find slang lookup table! Program will close.", , sgSlangLookupTable)
+            End
+        End If
+
+        ' Sorted, because words are looked up by binary search.
+        ReadFileSortFileSaveFile(sgSentiStrengthFolder & sgSlangLookupTable, sgSentiStrengthFolder & sgSlangLookupTable, bgOpenFilesInUTF8)
+
+        igSlangWordMax = 1000
+        igSlangWordCount = 0
+        ReDim sgSlangWord(igSlangWordMax)
+        ReDim sgSlangStandardEnglish(igSlangWordMax)
+
+        reader = New System.IO.StreamReader(sgSentiStrengthFolder & sgSlangLookupTable)
+        sLine = reader.ReadLine
+        While Not sLine Is Nothing
+            sTokens = sLine.Split(CType(vbTab, Char))
+            If UBound(sTokens) >= 1 Then 'Ignore lines without a tab
+                igSlangWordCount += 1
+                If igSlangWordCount > igSlangWordMax Then
+                    igSlangWordMax = igSlangWordMax * 2
+                    ReDim Preserve sgSlangWord(igSlangWordMax)
+                    ReDim Preserve sgSlangStandardEnglish(igSlangWordMax)
+                End If
+                sgSlangWord(igSlangWordCount) = sTokens(0)
+                sgSlangStandardEnglish(igSlangWordCount) = sTokens(1).Trim
+            End If
+            sLine = reader.ReadLine
+        End While
+        reader.Close()
+        bSlangLookupTableAlreadyLoaded = True
+    End Sub
+
+    Sub InitialiseDictionary(ByVal bOpenFilesInUTF8 As Boolean, ByVal bOverrideAllLoadedData As Boolean)
+        'Introduction: Loads the list of correctly spelt words used to correct words with repeated letters
+        'Inputs: sgDictionary, or sgDictionary2 if it is missing, in the data folder; one word a line
+
+        Static bDictionaryAlreadyLoaded As Boolean
+        Dim sDictionaryFile As String
+
+        If bDictionaryAlreadyLoaded And Not bOverrideAllLoadedData Then
+            Exit Sub
+        End If
+
+        sDictionaryFile = sgSentiStrengthFolder & sgDictionary
+        If Not System.IO.File.Exists(sDictionaryFile) Then sDictionaryFile = sgSentiStrengthFolder & sgDictionary2
+        ' Without a dictionary, spellings are still corrected by the repeated letter rules.
+        If Not System.IO.File.Exists(sDictionaryFile) Then Exit Sub
+
+        ' Sorted, because words are looked up by binary search.
+        ReadFileSortFileSaveFile(sDictionaryFile, sDictionaryFile, bOpenFilesInUTF8)
+        LoadCorrectSpellingWords(sDictionaryFile)
+        bDictionaryAlreadyLoaded = True
+    End Sub
+
+#Region "Tagging"
+    'Tagged text: <w>word</w>, <p>punctuation</p>, <e>emoticon</e>, and <br> between sentences.
+    'After TranslateComment a word tag may carry the original text (o=), the spelling after repeated letters were
+    'removed (c=) and the letters removed (r=), e.g. <w o=Sooooo c=so r=oooo>so</w>. Text between tags is spacing.
+
+    Function s_ParseAndTagComment(ByVal sText As String) As String
+        'Turns plain text into tagged text: words (letters, digits and apostrophes), emoticons from the emoticon table,
+        'runs of other punctuation, and a sentence break after punctuation that ends a sentence.
+        Dim sbTagged As New System.Text.StringBuilder
+        Dim iPos As Integer
+        Dim iEnd As Integer
+        Dim sEmoticon As String
+        Dim bSentenceEnded As Boolean
+
+        InitialiseEmoticonLookupTable(False)
+        If sText Is Nothing Then Return ""
+        sText = sText.Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbTab, " ")
+        iPos = 0
+        While iPos < sText.Length
+            If sText.Chars(iPos) = " " Then
+                iEnd = iPos + 1
+                While iEnd < sText.Length AndAlso sText.Chars(iEnd) = " "
+                    iEnd += 1
+                End While
+                If sbTagged.Length > 0 And iEnd < sText.Length Then sbTagged.Append(" ")
+            Else
+                If bSentenceEnded Then sbTagged.Append("<br>") : bSentenceEnded = False
+                sEmoticon = s_EmoticonAtPosition(sText, iPos)
+                If sEmoticon <> "" Then
+                    iEnd = iPos + sEmoticon.Length
+                    sbTagged.Append("<e>" & sEmoticon & "</e>")
+                ElseIf Char.IsLetterOrDigit(sText.Chars(iPos)) Then
+                    iEnd = iPos + 1
+                    While iEnd < sText.Length AndAlso (Char.IsLetterOrDigit(sText.Chars(iEnd)) OrElse (sText.Chars(iEnd) = "'" AndAlso iEnd + 1 < sText.Length AndAlso Char.IsLetter(sText.Chars(iEnd + 1))))
+                        iEnd += 1
+                    End While
+                    sbTagged.Append("<w>" & sText.Substring(iPos, iEnd - iPos) & "</w>")
+                Else
+                    'A run of punctuation ends at a space, a word or an emoticon
+                    iEnd = iPos + 1
+                    While iEnd < sText.Length AndAlso sText.Chars(iEnd) <> " " AndAlso Not Char.IsLetterOrDigit(sText.Chars(iEnd)) AndAlso s_EmoticonAtPosition(sText, iEnd) = ""
+                        iEnd += 1
+                    End While
+                    sbTagged.Append("<p>" & sText.Substring(iPos, iEnd - iPos) & "</p>")
+                    If sText.Substring(iPos, iEnd - iPos).IndexOfAny(".!?".ToCharArray) >= 0 Then bSentenceEnded = True
+                End If
+            End If
+            iPos = iEnd
+        End While
+        Return sbTagged.ToString
+    End Function
+
+    Private Function s_EmoticonAtPosition(ByRef sText As String, ByVal iPos As Integer) As String
+        'Returns the longest emoticon of the table starting at iPos, or "" - one ending in a letter or digit must not run into a word
+        Dim i As Integer
+        Dim iEnd As Integer
+        Dim sLongest As String = ""
+        For i = 1 To igEmoticonCount
+            If sgEmoticon(i).Length > sLongest.Length AndAlso String.CompareOrdinal(sText, iPos, sgEmoticon(i), 0, sgEmoticon(i).Length) = 0 AndAlso iPos + sgEmoticon(i).Length <= sText.Length Then
+                iEnd = iPos + sgEmoticon(i).Length
+                If iEnd = sText.Length OrElse Not (Char.IsLetterOrDigit(sText.Chars(iEnd)) AndAlso Char.IsLetterOrDigit(sText.Chars(iEnd - 1))) Then sLongest = sgEmoticon(i)
+            End If
+        Next
+        Return sLongest
+    End Function
+
+    Sub TranslateComment(ByRef sTaggedText As String, ByVal sLanguage As String, ByVal sGender As String)
+        'Puts each tagged word into standard form: repeated letters cut down and slang replaced by standard English.
+        'sLanguage and sGender are not used.
+        Dim sbTranslated As New System.Text.StringBuilder
+        Dim iPos As Integer
+        Dim iTagStart As Integer
+        Dim sAttributes As String = ""
+        Dim sOriginal As String
+        Dim sCorrected As String
+        Dim sRepeatedLetters As String
+        Dim sStandardWords() As String
+        Dim i As Integer
+
+        InitialiseSlangLookupTable(False)
+        InitialiseDictionary(bgOpenFilesInUTF8, False)
+        iPos = 0
+        iTagStart = sTaggedText.IndexOf("<w", iPos)
+        While iTagStart >= 0
+            sbTranslated.Append(sTaggedText.Substring(iPos, iTagStart - iPos))
+            iPos = iTagStart
+            sOriginal = s_ReadTag(sTaggedText, iPos, sAttributes)
+            sCorrected = sOriginal
+            sRepeatedLetters = ""
+            If bgCorrectRepeatedLetters Then CorrectRepeatedLetters(sCorrected, sRepeatedLetters)
+            i = i_FindStringPositionInSortedArray(sCorrected.ToLower, sgSlangWord, 1, igSlangWordCount)
+            If i > 0 Then
+                sStandardWords = sgSlangStandardEnglish(i).Split(" "c)
+            Else
+                sStandardWords = New String() {sCorrected}
+            End If
+            sbTranslated.Append("<w")
+            If sOriginal <> sCorrected Or i > 0 Then sbTranslated.Append(" o=" & sOriginal)
+            If sCorrected <> sStandardWords(0) Then sbTranslated.Append(" c=" & sCorrected)
+            If sRepeatedLetters <> "" Then sbTranslated.Append(" r=" & sRepeatedLetters)
+            sbTranslated.Append(">" & sStandardWords(0) & "</w>")
+            'Further words of a slang translation are marked as having no original text of their own
+            For i = 1 To UBound(sStandardWords)
+                sbTranslated.Append("<w o=>" & sStandardWords(i) & "</w>")
+            Next
+            iTagStart = sTaggedText.IndexOf("<w", iPos)
+        End While
+        sbTranslated.Append(sTaggedText.Substring(iPos))
+        sTaggedText = sbTranslated.ToString
+    End Sub
+
+    Private Sub CorrectRepeatedLetters(ByRef sWord As String, ByRef sRepeatedLetters As String)
+        'Cuts letters repeated more than twice to two, and doubles that can't occur (sgLettersThatCantOccurTwice...) to one;
+        'if the result is not in the dictionary, a letter of a double is removed where that gives a dictionary word.
+        'sRepeatedLetters returns the letters removed. Words in the dictionary are left as they are.
+        Dim sLower As String = sWord.ToLower
+        Dim sbCut As New System.Text.StringBuilder
+        Dim i As Integer
+        Dim iRun As Integer
+        Dim c As Char
+
+        If i_FindStringPositionInSortedArray(sLower, sgCorrectWord, 1, igCorrectWordCount) > 0 Then Exit Sub
+        For i = 0 To sLower.Length - 1
+            c = sLower.Chars(i)
+            If i > 0 AndAlso c = sLower.Chars(i - 1) Then iRun += 1 Else iRun = 1
+            If Char.IsLetter(c) AndAlso (iRun > 2 OrElse (iRun = 2 AndAlso (If(i = sLower.Length - 1, sgLettersThatCantOccurTwiceAtWordEndings, sgLettersThatCantOccurTwiceWithinWords).IndexOf(c) >= 0))) Then
+                sRepeatedLetters &= c
+            Else
+                sbCut.Append(c)
+            End If
+        Next
+        sLower = sbCut.ToString
+        If bgCorrectSpellingsWithRepeatedLetter AndAlso i_FindStringPositionInSortedArray(sLower, sgCorrectWord, 1, igCorrectWordCount) < 1 Then
+            For i = 1 To sLower.Length - 1
+                If sLower.Chars(i) = sLower.Chars(i - 1) AndAlso i_FindStringPositionInSortedArray(sLower.Remove(i, 1), sgCorrectWord, 1, igCorrectWordCount) > 0 Then
+                    sRepeatedLetters &= sLower.Chars(i)
+                    sLower = sLower.Remove(i, 1)
+                    Exit For
+                End If
+            Next
+        End If
+        If sRepeatedLetters <> "" Then sWord = sLower
+    End Sub
+
+    Private Function s_ReadTag(ByRef sTaggedText As String, ByRef iCount As Integer, ByRef sAttributes As String) As String
+        'Returns the content of the tag that starts at iCount (e.g. <w c=so>so</w>) and moves iCount past its end tag
+        Dim sTagLetter As String = sTaggedText.Substring(iCount + 1, 1)
+        Dim iContentStart As Integer = sTaggedText.IndexOf(">", iCount) + 1
+        Dim iEndTag As Integer = sTaggedText.IndexOf("</" & sTagLetter & ">", iContentStart)
+        sAttributes = sTaggedText.Substring(iCount + 2, iContentStart - iCount - 3)
+        s_ReadTag = sTaggedText.Substring(iContentStart, iEndTag - iContentStart)
+        iCount = iEndTag + 4
+    End Function
+
+    Private Function s_TagAttribute(ByRef sAttributes As String, ByVal sName As String, ByVal sDefault As String) As String
+        For Each sAttribute As String In sAttributes.Split(" "c)
+            If sAttribute.StartsWith(sName & "=") Then Return sAttribute.Substring(sName.Length + 1)
+        Next
+        Return sDefault
+    End Function
+
+    Sub GetWordFromTaggedText(ByRef sTaggedText As String, ByRef iCount As Integer, ByRef sCorrectedSpelling As String, ByRef sWord As String, ByRef sRepeatedLetters As String)
+        Dim sAttributes As String = ""
+        sWord = s_ReadTag(sTaggedText, iCount, sAttributes)
+        sCorrectedSpelling = s_TagAttribute(sAttributes, "c", sWord)
+        sRepeatedLetters = s_TagAttribute(sAttributes, "r", "")
+    End Sub
+
+    Sub GetPunctuationFromTaggedText(ByRef sTaggedText As String, ByRef iCount As Integer, ByRef sType As String, ByRef sPunctuation As String, ByRef sPunctuationRepeatedLetters As String)
+        Dim sAttributes As String = ""
+        Dim sRun As String = s_ReadTag(sTaggedText, iCount, sAttributes)
+        sType = "p"
+        sPunctuation = sRun.Substring(0, 1)
+        If sRun.Length > 1 Then sPunctuationRepeatedLetters = sRun Else sPunctuationRepeatedLetters = ""
+    End Sub
+
+    Sub GetEmoticonFromTaggedText(ByRef sTaggedText As String, ByRef iCount As Integer, ByRef sEmoticon As String, ByRef sEmoticonStrength As String)
+        Dim sAttributes As String = ""
+        Dim i As Integer
+        sEmoticon = s_ReadTag(sTaggedText, iCount, sAttributes)
+        sEmoticonStrength = ""
+        If Not bgUseEmoticons Then Exit Sub
+        For i = 1 To igEmoticonCount
+            If sgEmoticon(i) = sEmoticon Then sEmoticonStrength = CStr(igEmoticonStrength(i)) : Exit Sub
+        Next
+    End Sub
+
+    Function s_ConvertTaggedTextToPlainText(ByVal sTaggedText As String) As String
+        'The text as it was before tagging: each tag's original text, with the spacing between tags
+        Dim sbPlain As New System.Text.StringBuilder
+        Dim sAttributes As String = ""
+        Dim sContent As String
+        Dim iCount As Integer = 0
+        While iCount < sTaggedText.Length
+            If String.CompareOrdinal(sTaggedText, iCount, "<br>", 0, 4) = 0 Then
+                iCount += 4
+            ElseIf sTaggedText.Chars(iCount) = "<" Then
+                sContent = s_ReadTag(sTaggedText, iCount, sAttributes)
+                sbPlain.Append(s_TagAttribute(sAttributes, "o", sContent))
+            Else
+                sbPlain.Append(sTaggedText.Chars(iCount))
+                iCount += 1
+            End If
+        End While
+        Return sbPlain.ToString
+    End Function
+
+    Function s_ClassifyTextAndReport(ByVal sText As String, Optional ByRef iPositive As Integer = 0, Optional ByRef iNegative As Integer = 0) As String
+        'Tags, translates and scores a plain text; returns what the report options ask for, tab separated, in the order of s_ReportColumnNames
+        Dim sTaggedText As String
+        Dim sRationale As String = ""
+        Dim sTranslation As String = ""
+        Dim sReport As String = ""
+
+        InitialiseGlobalVariablesNeededForEmotionDetection()
+        sTaggedText = s_ParseAndTagComment(sText)
+        TranslateComment(sTaggedText, Nothing, Nothing)
+        DetectEmotionInText2(sTaggedText, iPositive, iNegative, sRationale, sTranslation)
+        If bgReportSentimentStrengthClassifications Then sReport &= vbTab & iPositive & vbTab & iNegative
+        If bgReportTranslation Then sReport &= vbTab & sTranslation.Trim
+        If bgReportTaggedText Then sReport &= vbTab & sTaggedText
+        If bgReportTextConvertedFromTags Then sReport &= vbTab & s_ConvertTaggedTextToPlainText(sTaggedText)
+        If bgReportClassificationRationale Then sReport &= vbTab & sRationale.Trim
+        If sReport = "" Then Return ""
+        Return sReport.Substring(1)
+    End Function
+
+    Function s_ReportColumnNames() As String
+        Dim sNames As String = ""
+        If bgReportSentimentStrengthClassifications Then sNames &= vbTab & "Positive" & vbTab & "Negative"
+        If bgReportTranslation Then sNames &= vbTab & "Translation"
+        If bgReportTaggedText Then sNames &= vbTab & "Tagged text"
+        If bgReportTextConvertedFromTags Then sNames &= vbTab & "Text converted from tags"
+        If bgReportClassificationRationale Then sNames &= vbTab & "Rationale"
+        If sNames = "" Then Return ""
+        Return sNames.Substring(1)
+    End Function
+#End Region
 
 End Module

@@ -660,4 +660,16 @@ LogError:
         Return sBuilderResultText
     End Function
 
+    Public Function s_PorterAlgorithm(ByVal sWord As String) As String
+        'Returns the Porter stem of a word, e.g. running -> run
+        Dim stemmer As New Lucene.Net.Tartarus.Snowball.Ext.PorterStemmer
+        stemmer.SetCurrent(sWord)
+        stemmer.Stem()
+        Return stemmer.Current
+    End Function
+
+    Public Sub PorterAlgorithm(ByRef sWord As String)
+        sWord = s_PorterAlgorithm(sWord)
+    End Sub
+
 End Module
