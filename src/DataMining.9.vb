@@ -278,9 +278,9 @@ ByRef sArffFile As String)
 
     Public Function s_GetFileNameOfFile(ByRef sFileNameAndPath As String) As String
         Dim iPos As Integer
-        ' Only a backslash after the first character splits the name: "C:\data\a.arff" gives
-        ' "a.arff". A name with no backslash, or one only at index 0, is returned whole.
-        iPos = sFileNameAndPath.LastIndexOf("\")
+        ' Only a separator (\ or /) after the first character splits the name: "C:\data\a.arff"
+        ' gives "a.arff". A name with none, or one only at index 0, is returned whole.
+        iPos = sFileNameAndPath.LastIndexOfAny("\/".ToCharArray)
         If iPos > 0 Then
             Return sFileNameAndPath.Substring(iPos + 1)
         Else
@@ -290,9 +290,9 @@ ByRef sArffFile As String)
 
     Public Function s_GetPathOfFile(ByRef sFileNameAndPath As String) As String
         Dim iPos As Integer
-        ' "C:\data\a.arff" gives "C:\data". With no usable backslash the whole input is returned,
+        ' "C:\data\a.arff" gives "C:\data". With no usable separator the whole input is returned,
         ' not an empty path.
-        iPos = sFileNameAndPath.LastIndexOf("\")
+        iPos = sFileNameAndPath.LastIndexOfAny("\/".ToCharArray)
         If iPos > 0 Then
             Return sFileNameAndPath.Substring(0, iPos)
         Else

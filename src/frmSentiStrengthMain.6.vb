@@ -335,7 +335,7 @@ Partial Public Class frmSentiStrengthMain
                             End If
                         End If
                         'for pre-defined categories just need to see if it is in the list and then process
-                        If bSplitCategoryOKToKeep(iSplitCatVal) Then
+                        If iSplitCatVal <= MAXCATEGORIES AndAlso bSplitCategoryOKToKeep(iSplitCatVal) Then
                             If iOutputType = igBINARY Then
                                 If iSentiScaleRating <> 0 Then
                                     iswCat(iSplitCatVal).WriteLine(CStr(iSentiScaleRating) & vbTab & sLines(iTextCol))
@@ -356,7 +356,7 @@ Partial Public Class frmSentiStrengthMain
         isr.Close()
         isw.Close()
         If iCategories > 0 Then
-            For iCategory As Integer = 1 To Math.Min(iMaxCatItems, iCategories)
+            For iCategory As Integer = 1 To Math.Min(MAXCATEGORIES, iCategories)
                 If bSplitCategoryOKToKeep(iCategory) Then iswCat(iCategory).Close() : Application.DoEvents()
             Next
         End If
@@ -535,7 +535,7 @@ Partial Public Class frmSentiStrengthMain
     End Sub
 
     'Make equal number pf lines per category
-    Private Sub MakeEqualSampleRandomSubset(ByRef sInputFile As String, ByRef sOutputFile As String, ByRef iMaxPerCategory As Integer, ByRef iLinesSaved As Integer, ByRef sRatings As String)
+    Friend Sub MakeEqualSampleRandomSubset(ByRef sInputFile As String, ByRef sOutputFile As String, ByRef iMaxPerCategory As Integer, ByRef iLinesSaved As Integer, ByRef sRatings As String)
         ' Only lines with a tab after at least one character are counted. The second pass uses the
         ' same test, so line numbers match between passes.
         Dim iTotalLines As Integer

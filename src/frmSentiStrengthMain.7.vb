@@ -12,7 +12,7 @@ Partial Public Class frmSentiStrengthMain
     ''' the count of the rarest rating. iMinRatingCount, iLinesSaved and sRatings are passed back
     ''' ByRef; iLinesSaved is only added to, so callers start it at zero.
     ''' </summary>
-    Private Sub MakeLargestEqualSampleSubset(ByRef sInputFile As String, ByRef sOutputFile As String, ByRef iMinRatingCount As Integer, ByRef iLinesSaved As Integer, ByRef sRatings As String)
+    Friend Sub MakeLargestEqualSampleSubset(ByRef sInputFile As String, ByRef sOutputFile As String, ByRef iMinRatingCount As Integer, ByRef iLinesSaved As Integer, ByRef sRatings As String)
         Dim iLines As Integer = i_CountLinesInFile(sInputFile)
         Text &= " counted... "
         Application.DoEvents()

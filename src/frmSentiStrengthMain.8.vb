@@ -217,7 +217,7 @@ Partial Public Class frmSentiStrengthMain
 
     Public Function s_CountNumbersInEachCategory(ByRef sFilename As String) As String
         Dim nLastPosUsedInTrie As Integer
-        Dim sResults As String
+        Dim sResults As String = ""
         Dim i As Integer
         Dim nLines As Integer = i_CountLinesInFile(sFilename)
         Dim iTabPos As Integer
