@@ -383,7 +383,7 @@ Partial Module DataMining
                             ' Correlation takes features alternately from the low, negative end
                             ' and the high end of the ranking. This keeps strongly negative and
                             ' strongly positive features in about equal numbers.
-                            bSelectAttribute(iIndex(iAttributeCount - i)) = True
+                            bSelectAttribute(iIndex(iAttributeCount - i + 1)) = True
                             iFeaturesToSelect -= 1
                         End If
                         If iFeaturesToSelect < 1 Then
@@ -400,18 +400,18 @@ Partial Module DataMining
                             Exit For
                         Else
                             'don't worry about selecting lots of words, just bigrams - ensure bigrams etc are selected
-                            bAttributeIsWordBigramTrigram = b_AttributeIsWordsBigramsOrTrigrams(sAttributes, iIndex(iAttributeCount - i))
+                            bAttributeIsWordBigramTrigram = b_AttributeIsWordsBigramsOrTrigrams(sAttributes, iIndex(iAttributeCount - i + 1))
                             ' Only one Words, Bigrams or Trigrams attribute may be selected. Later
                             ' ones are skipped without using up the feature count, so the loop
                             ' reaches further down the list.
                             If bAttributeIsWordBigramTrigram Then
                                 If Not bHaveSelectedAnNgramAlready Then
-                                    bSelectAttribute(iIndex(iAttributeCount - i)) = True
+                                    bSelectAttribute(iIndex(iAttributeCount - i + 1)) = True
                                     iFeaturesToSelect -= 1
                                     bHaveSelectedAnNgramAlready = True
                                 End If
                             Else
-                                bSelectAttribute(iIndex(iAttributeCount - i)) = True
+                                bSelectAttribute(iIndex(iAttributeCount - i + 1)) = True
                                 iFeaturesToSelect -= 1
                             End If
                         End If
@@ -449,8 +449,9 @@ Partial Module DataMining
     End Sub
 
     Private Function b_AttributeIsWordsBigramsOrTrigrams(ByRef sAttributes() As String, ByVal iAttribute As Integer) As Boolean
-        Dim sInitialAttributeName As String = sAttributes(iAttribute)
-        ' The match is exact and case-sensitive on the whole stored attribute string.
+        ' The name is the second word of the stored "@attribute Name type" line; the match is
+        ' exact and case-sensitive.
+        Dim sInitialAttributeName As String = sAttributes(iAttribute).Split(" "c)(1)
         Select Case sInitialAttributeName
             Case "Words", "Bigrams", "Trigrams" : Return True
         End Select
