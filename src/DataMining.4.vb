@@ -433,7 +433,7 @@ Partial Module DataMining
         Loop
 
         If iCount > 0 Then
-            sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fAlphaSum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000"))
+            sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fAlphaSum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000") & vbTab & iCount)
         End If
 
 
