@@ -48,7 +48,7 @@ Partial Public Class frmSentiStrengthMain
             iNumberOfSets = Val(InputBox("How many sets of files should be created?", , "30"))
             If MsgBox("SVMlight rather than ARFF output files?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then bSVMlightOutputFiles = True
             If bSVMlightOutputFiles Then
-                If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & System.Windows.Forms.Application.ExecutablePath.Substring(0, System.Windows.Forms.Application.ExecutablePath.LastIndexOf("\")) & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
+                If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & Application.StartupPath & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
             Else
                 ' The batch names the ARFF files without their folder, so it runs in that folder.
                 If MsgBox("Run WekaMachineLearning on all the files created now? WekaMachineLearning must be in the folder of the files " & vbCrLf & sOutputFiles & vbCrLf & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
