@@ -463,13 +463,13 @@ Partial Module DataMining
         swOut.WriteLine("Count" & vbTab & sLine)
         sLine = srIn.ReadLine()
         While sLine IsNot Nothing
-            ' Rows of 20 characters or fewer are skipped. Longer rows must have at least 8
+            ' Rows of 20 characters or fewer are skipped. Longer rows must have at least 9
             ' tab-separated fields.
             If sLine.Length > 20 Then
                 sData = sLine.Split(vbTab)
-                ' Groups only consecutive rows whose fields 4 to 7 match the group's first row. A
-                ' key that reappears after a different row starts a new group.
-                If sInputfileTemp <> sData(4) OrElse sMethodTemp <> sData(5) OrElse sDataTemp <> sData(6) OrElse sPolarityTemp <> sData(7) Then
+                ' Groups only consecutive rows whose fields 5 to 8 (after the five measures) match
+                ' the group's first row. A key that reappears after a different row starts a new group.
+                If sInputfileTemp <> sData(5) OrElse sMethodTemp <> sData(6) OrElse sDataTemp <> sData(7) OrElse sPolarityTemp <> sData(8) Then
                     If iEntries > 0 Then
                         iTab = sRawData.IndexOf(vbTab)
                         iSecondTab = sRawData.IndexOf(vbTab, iTab + 1)
@@ -480,10 +480,10 @@ Partial Module DataMining
                         sRawData = sRawData.Substring(iSecondTab)
                         swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & sRawData)
                     End If
-                    sInputfileTemp = sData(4)
-                    sMethodTemp = sData(5)
-                    sDataTemp = sData(6)
-                    sPolarityTemp = sData(7)
+                    sInputfileTemp = sData(5)
+                    sMethodTemp = sData(6)
+                    sDataTemp = sData(7)
+                    sPolarityTemp = sData(8)
                     iEntries = 0
                     fTotalaAcc(0) = 0
                     fTotalaAcc(1) = 0

@@ -437,4 +437,111 @@ Module Statistics
 
     End Function
 
+    'For each column of a tab-delimited file with a header line, writes the column heading, the count of numbers in it,
+    'their mean and the Student T 95% confidence interval bounds from ConfidenceInterval95. Cells that are not numbers are skipped.
+    Public Sub ConfidenceInterval95ForColsInFile(ByVal sInputFile As String, ByVal sOutputFile As String)
+        Dim sLines() As String = System.IO.File.ReadAllLines(sInputFile)
+        Dim sHeadings() As String = sLines(0).Split(vbTab)
+        Dim sFields() As String
+        Dim fData(sLines.Length) As Double
+        Dim iDataCount As Integer
+        Dim fLeftCI, fMean, fRightCI As Double
+        Dim sw As New System.IO.StreamWriter(sOutputFile)
+        sw.WriteLine("Column" & vbTab & "N" & vbTab & "Mean" & vbTab & "Lower95CI" & vbTab & "Upper95CI")
+        For iCol As Integer = 0 To UBound(sHeadings)
+            iDataCount = 0
+            For iLine As Integer = 1 To UBound(sLines)
+                sFields = sLines(iLine).Split(vbTab)
+                If iCol <= UBound(sFields) AndAlso IsNumeric(sFields(iCol)) Then
+                    iDataCount += 1
+                    fData(iDataCount) = Val(sFields(iCol))
+                End If
+            Next
+            fMean = f_Mean(fData, iDataCount)
+            ConfidenceInterval95(fData, iDataCount, fLeftCI, fMean, fRightCI)
+            sw.WriteLine(sHeadings(iCol) & vbTab & iDataCount & vbTab & Format(fMean, "0.0000") & vbTab & Format(fLeftCI, "0.0000") & vbTab & Format(fRightCI, "0.0000"))
+        Next
+        sw.Close()
+    End Sub
+
+    'For a raw-results summary (SummariseMLAccuracyFromRawResults output: five measures, then descriptors), groups consecutive rows
+    'whose fields 5 to 8 match, as AverageSummariseMLAccuracyFromRawResultsAll does, and writes the count, then for each measure
+    'the mean and Student T 95% confidence interval bounds, then the group's descriptors
+    Public Sub ConfidenceInterval95ByMethod(ByVal sSummaryFile As String, ByVal sOutputFile As String)
+        Dim sLines() As String = System.IO.File.ReadAllLines(sSummaryFile)
+        Dim sHeadings() As String = sLines(0).Split(vbTab)
+        Dim sFields() As String = Nothing
+        Dim sGroup As String = Nothing, sDescriptors As String, sGroupFields As String = ""
+        Dim fData(4)() As Double
+        Dim iDataCount As Integer
+        Dim iMeasure As Integer
+        Dim fLeftCI, fMean, fRightCI As Double
+        Dim sw As New System.IO.StreamWriter(sOutputFile)
+        sw.Write("Count")
+        For iMeasure = 0 To 4
+            ReDim fData(iMeasure)(sLines.Length)
+            sw.Write(vbTab & sHeadings(iMeasure) & vbTab & "Lower95CI" & vbTab & "Upper95CI")
+        Next
+        sw.WriteLine(vbTab & String.Join(vbTab, sHeadings, 5, UBound(sHeadings) - 4))
+        'The pass one beyond the last line ends the last group
+        For iLine As Integer = 1 To sLines.Length
+            sDescriptors = Nothing
+            If iLine < sLines.Length Then
+                sFields = sLines(iLine).Split(vbTab)
+                If UBound(sFields) < 8 Then Continue For
+                sDescriptors = String.Join(vbTab, sFields, 5, 4)
+            End If
+            If sDescriptors <> sGroup Then
+                If iDataCount > 0 Then
+                    sw.Write(iDataCount)
+                    For iMeasure = 0 To 4
+                        fMean = f_Mean(fData(iMeasure), iDataCount)
+                        ConfidenceInterval95(fData(iMeasure), iDataCount, fLeftCI, fMean, fRightCI)
+                        sw.Write(vbTab & Format(fMean, "0.0000") & vbTab & Format(fLeftCI, "0.0000") & vbTab & Format(fRightCI, "0.0000"))
+                    Next
+                    sw.WriteLine(sGroupFields)
+                End If
+                sGroup = sDescriptors
+                iDataCount = 0
+                If sDescriptors IsNot Nothing Then sGroupFields = vbTab & String.Join(vbTab, sFields, 5, UBound(sFields) - 4)
+            End If
+            If sDescriptors IsNot Nothing Then
+                iDataCount += 1
+                For iMeasure = 0 To 4
+                    fData(iMeasure)(iDataCount) = Val(sFields(iMeasure))
+                Next
+            End If
+        Next
+        sw.Close()
+    End Sub
+
+    'Krippendorff's alpha with the interval distance for a tab-delimited file with one column per coder and one row per text.
+    'Cells that are not numbers (blanks, headings) are missing; texts with fewer than two codes cannot be paired and are left out.
+    'Alpha = 1 - Do/De, from the squared differences of all ordered pairs of codes within each text (each text weighted by
+    '1/(codes - 1)) and of all ordered pairs of the paired codes; for a set of m codes these sum to 2(m * sum of squares - sum^2).
+    Public Function f_KrippendorffAlphaInterval(ByVal sInputFile As String) As Double
+        Dim fTextSum, fTextSumSq, fAllSum, fAllSumSq, fWithin As Double
+        Dim iTextCount, iAllCount As Integer
+        For Each sLine As String In System.IO.File.ReadAllLines(sInputFile)
+            fTextSum = 0
+            fTextSumSq = 0
+            iTextCount = 0
+            For Each sCode As String In sLine.Split(vbTab)
+                If IsNumeric(sCode) Then
+                    iTextCount += 1
+                    fTextSum += Val(sCode)
+                    fTextSumSq += Val(sCode) ^ 2
+                End If
+            Next
+            If iTextCount >= 2 Then
+                fWithin += 2 * (iTextCount * fTextSumSq - fTextSum ^ 2) / (iTextCount - 1)
+                iAllCount += iTextCount
+                fAllSum += fTextSum
+                fAllSumSq += fTextSumSq
+            End If
+        Next
+        'Do = fWithin / n and De = 2(n * fAllSumSq - fAllSum^2) / (n(n - 1)); with no variation at all this is 0/0, NaN
+        Return 1 - (iAllCount - 1) * fWithin / (2 * (iAllCount * fAllSumSq - fAllSum ^ 2))
+    End Function
+
 End Module
