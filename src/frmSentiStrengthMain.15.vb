@@ -43,7 +43,7 @@ Partial Public Class frmSentiStrengthMain
         If ofdOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             sResultsFile = ofdOpenFile.FileName
             ' Cancelling gives 0, which writes an empty summary.
-            iClassificationType = Val(InputBox("Which type of classification? 1 = positive and negative, 2 = scale", , "2"))
+            iClassificationType = Val(InputBox("Classification type? 1 = pos+neg, 2 = scale", , "2"))
             Me.Cursor = Cursors.WaitCursor
             SummariseMLAccuracyFromRawResults(sResultsFile, iClassificationType, s_ChopFileNameExtension(sResultsFile) & " summary.txt")
             ofdOpenFile.FileName = sResultsFile
@@ -59,7 +59,7 @@ Partial Public Class frmSentiStrengthMain
         ofdOpenFile.Title = "Select any one machine learning RESULTS text file in directory to be processed"
         If ofdOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             sFolder = IO.Path.GetDirectoryName(ofdOpenFile.FileName)
-            iClassificationType = Val(InputBox("Which type of classification? 1 = positive and negative, 2 = scale", , "2"))
+            iClassificationType = Val(InputBox("Classification type? 1 = pos+neg, 2 = scale", , "2"))
             Me.Cursor = Cursors.WaitCursor
             sOldTitle = Me.Text
             ' The summary goes beside the folder, not in it, so it is not read as a results file next time.
@@ -140,7 +140,7 @@ Partial Public Class frmSentiStrengthMain
         ofdOpenFile.Title = "Select the file with one integer per line"
         If ofdOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             iCount = i_ReadProbabilityCategoryList(ofdOpenFile.FileName, 1, 1, fUnused, iList)
-            iCut = Val(InputBox("Values up to which number belong before the midpoint?", , "0"))
+            iCut = Val(InputBox("Cut value (values <= it come first)?", , "0"))
             iMid = i_FindMidPointOfList(iCut, iList, 1, iCount)
             MsgBox("The best midpoint is after entry " & iMid & " of " & iCount, , ofdOpenFile.FileName)
         End If
@@ -152,7 +152,7 @@ Partial Public Class frmSentiStrengthMain
         ofdOpenFile.Title = "Select the file of number-tab-category lines"
         If ofdOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             iCount = i_ReadProbabilityCategoryList(ofdOpenFile.FileName, 1, 2, fProbs, iCats)
-            iCut = Val(InputBox("Categories up to which number belong below the midpoint?", , "0"))
+            iCut = Val(InputBox("Cut category (categories <= it come first)?", , "0"))
             MsgBox("Midpoint number: " & f_FindMidProbabilityOfCategoryProbabilityList(iCut, fProbs, iCats, 1, iCount), , ofdOpenFile.FileName)
         End If
     End Sub
@@ -208,7 +208,7 @@ Partial Public Class frmSentiStrengthMain
             Next
             FindOptimalClassBoundaries(fProbAscending, iClass, iCount, iBoundaries, iMax - iMin)
             For i = 1 To iMax - iMin
-                sBoundaries &= "Category " & (iMin + i) & " from probability " & fProbAscending(iBoundaries(i)) & vbCrLf
+                sBoundaries &= "Category " & (iMin + i) & " from probability " & Format(fProbAscending(iBoundaries(i)), "0.0000") & vbCrLf
             Next
             MsgBox(sBoundaries, , ofdOpenFile.FileName)
         End If
