@@ -56,9 +56,9 @@ Partial Public Class frmSentiStrengthMain
             sbpTask.Text = "Subsumed X valid"
             sbpFile.Text = sArffFileIn.Substring(sArffFileIn.LastIndexOf("\") + 1)
             If bSVMlightOutputFiles Then
-                If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & System.Windows.Forms.Application.ExecutablePath.Substring(0, System.Windows.Forms.Application.ExecutablePath.LastIndexOf("\")) & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
+                If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & System.Windows.Forms.Application.StartupPath & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
             Else
-                If MsgBox("Run WekaMachineLearning all the files created now? WekaMachineLearning must be in the following location " & vbCrLf & System.Windows.Forms.Application.ExecutablePath.Substring(0, System.Windows.Forms.Application.ExecutablePath.LastIndexOf("\")) & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
+                If MsgBox("Run WekaMachineLearning all the files created now? WekaMachineLearning must be in the following location " & vbCrLf & System.Windows.Forms.Application.StartupPath & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
             End If
 
             Me.Cursor = Cursors.WaitCursor
@@ -180,8 +180,8 @@ Partial Public Class frmSentiStrengthMain
             sOldTitle = Me.Text
             Me.Text = "Working..."
             Application.DoEvents()
-            ' The folder is the chosen file's path up to its last backslash.
-            AnalyseResultsAllFilesInFolder(ofdOpenFile.FileName.Substring(0, ofdOpenFile.FileName.LastIndexOf("\")))
+            ' The folder is the chosen file's path up to its last backslash or slash.
+            AnalyseResultsAllFilesInFolder(s_GetPathOfFile(ofdOpenFile.FileName))
             Me.Cursor = Cursors.Default
             Me.Text = sOldTitle
             Beep()
@@ -296,7 +296,7 @@ Partial Public Class frmSentiStrengthMain
                 Else 'process text
                     ' The tags are removed so they are not scored as words.
                     If (sDataToReceive.IndexOf("<input>") >= 0) Then sDataToReceive = sDataToReceive.Replace("<input>", "")
-                    If (sDataToReceive.IndexOf("<\input>") >= 0) Then sDataToReceive = sDataToReceive.Replace("<\input>", "")
+                    If (sDataToReceive.IndexOf("</input>") >= 0) Then sDataToReceive = sDataToReceive.Replace("</input>", "")
 
                     sTaggedText = s_ParseAndTagComment(sDataToReceive)
                     'this is to simplify the text into basic terms repeating letters are >2 to =2, u>you, l>like, r>are and n>and etc.
@@ -318,7 +318,7 @@ Partial Public Class frmSentiStrengthMain
                 Dim msg() As Byte = System.Text.Encoding.ASCII.GetBytes("<output>" & vbCrLf & vbTab _
                     & "<positive>" & iPosPUnormed & "</positive>" & vbCrLf & vbTab & _
                     "<negative>" & -iNegNnormed & "</negative>" _
-                    & vbCrLf & "<output>")
+                    & vbCrLf & "</output>")
                 stream.Write(msg, 0, msg.Length)
                 ' Each connection carries one request; the client is closed after the single
                 ' reply.
@@ -326,7 +326,7 @@ Partial Public Class frmSentiStrengthMain
             End While
 
         Catch ex As System.Net.Sockets.SocketException
-            MsgBox("SocketException: {0}", , ex.Message)
+            MsgBox("SocketException: " & ex.Message)
         End Try
     End Sub
 
