@@ -292,7 +292,7 @@ Partial Public Class frmSentiStrengthMain
                 'no data received - ping to check still alice
                 If sDataToReceive = "" Then
                     iPosPUnormed = 1
-                    iNegNnormed = 1
+                    iNegNnormed = -1
                 Else 'process text
                     ' The tags are removed so they are not scored as words.
                     If (sDataToReceive.IndexOf("<input>") >= 0) Then sDataToReceive = sDataToReceive.Replace("<input>", "")
