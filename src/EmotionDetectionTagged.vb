@@ -174,9 +174,9 @@ Module EmotionDetectionTagged
             Exit Sub
         End If
 
-        ' A backslash after the first character marks a full path; otherwise the name is joined to
+        ' A backslash (or slash) after the first character marks a full path; otherwise the name is joined to
         ' sgSentiStrengthFolder.
-        If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.IndexOf("\") > 0 Then
+        If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.LastIndexOfAny("\/".ToCharArray) > 0 Then
             If System.IO.File.Exists(sgSentimentLookupTable) Then
                 sEmotionDataFile = sgSentimentLookupTable
             Else
@@ -263,7 +263,7 @@ Module EmotionDetectionTagged
 
         ' The secondary table follows the primary table's rule: the bare name when the primary
         ' name holds a path, and the folder-joined name otherwise.
-        If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.IndexOf("\") > 0 Then
+        If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.LastIndexOfAny("\/".ToCharArray) > 0 Then
             sEmotionDataFile = sgEmotionLookupTableSecondary
         Else
             'If not file name passed with path, then assume in same folder
@@ -325,7 +325,7 @@ Module EmotionDetectionTagged
         Dim i As Integer
 
         If sFileName = "" Then
-            If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.IndexOf("\") > 0 Then
+            If Not sgSentimentLookupTable Is Nothing AndAlso sgSentimentLookupTable.LastIndexOfAny("\/".ToCharArray) > 0 Then
                 sFileName = sgSentimentLookupTable
             Else
                 'If not file name passed with path, then assume in same folder
@@ -999,7 +999,7 @@ Module EmotionDetectionTagged
                             ' As with words, only this call moves iCount past the punctuation tag.
                             GetPunctuationFromTaggedText(sTaggedSentence, iCount, sType, sPunctuation, sPunctuationRepeatedLetters)
 
-                            If sPunctuationRepeatedLetters <> "" AndAlso sPunctuationRepeatedLetters.IndexOf("!") >= 0 Then
+                            If bgUseMultiplePunctuationExclamationMarks AndAlso sPunctuationRepeatedLetters <> "" AndAlso sPunctuationRepeatedLetters.IndexOf("!") >= 0 Then
                                 ' Punctuation emphasis changes the latest word's score. Before any
                                 ' word, iWordTotal is 0, so the change goes to slot 0, which
                                 ' sentence collation never reads.
