@@ -1575,4 +1575,211 @@ Module EmotionDetectionTagged
     End Function
 #End Region
 
+#Region "Optimisation"
+    'Texts coded by people, from index 1: tagged and translated when preloaded, else plain and tagged at each scoring
+    Private sgCodedText() As String
+    Private igCodedPositive() As Integer
+    Private igCodedNegative() As Integer
+    Private igCodedTextCount As Integer
+    Private bgCodedTextTagged As Boolean
+
+    Private Function s_TagAndTranslate(ByVal sText As String) As String
+        Dim sTaggedText As String = s_ParseAndTagComment(sText)
+        TranslateComment(sTaggedText, Nothing, Nothing)
+        Return sTaggedText
+    End Function
+
+    Private Function i_LoadCodedTexts(ByVal sCodedFile As String, ByVal bPreloadData As Boolean) As Integer
+        'Reads a header line, then lines of correct positive<tab>correct negative<tab>text; returns the number of texts
+        Dim sLines() As String = System.IO.File.ReadAllLines(sCodedFile)
+        Dim sData() As String
+        Dim i As Integer
+        InitialiseGlobalVariablesNeededForEmotionDetection()
+        igCodedTextCount = 0
+        bgCodedTextTagged = bPreloadData
+        ReDim sgCodedText(sLines.Length)
+        ReDim igCodedPositive(sLines.Length)
+        ReDim igCodedNegative(sLines.Length)
+        For i = 1 To UBound(sLines)
+            sData = sLines(i).Split(CChar(vbTab))
+            If UBound(sData) >= 2 Then
+                igCodedTextCount += 1
+                igCodedPositive(igCodedTextCount) = CInt(Val(sData(0)))
+                igCodedNegative(igCodedTextCount) = CInt(Val(sData(1)))
+                sgCodedText(igCodedTextCount) = sData(2)
+                If bPreloadData Then sgCodedText(igCodedTextCount) = s_TagAndTranslate(sData(2))
+            End If
+        Next
+        Return igCodedTextCount
+    End Function
+
+    Private Function i_RightForTexts(ByRef iTextList() As Integer, ByVal iListCount As Integer, Optional ByRef iWithin1 As Integer = 0, Optional ByRef iWordFreq() As Integer = Nothing) As Integer
+        'Scores the coded texts iTextList(1..iListCount) with the current weights; returns the positive plus negative strengths scored right
+        Dim iCorrectPos(iListCount), iCorrectNeg(iListCount), iPos(iListCount), iNeg(iListCount) As Integer
+        Dim sTaggedText As String
+        Dim sRationale As String = ""
+        Dim sTranslation As String = ""
+        Dim i As Integer
+        For i = 1 To iListCount
+            sTaggedText = sgCodedText(iTextList(i))
+            If Not bgCodedTextTagged Then sTaggedText = s_TagAndTranslate(sTaggedText)
+            DetectEmotionInText2(sTaggedText, iPos(i), iNeg(i), sRationale, sTranslation, iWordFreq)
+            iCorrectPos(i) = igCodedPositive(iTextList(i))
+            iCorrectNeg(i) = igCodedNegative(iTextList(i))
+        Next
+        iWithin1 = i_Within1(iCorrectPos, iPos, iListCount) + i_Within1(iCorrectNeg, iNeg, iListCount)
+        Return i_Correct(iCorrectPos, iPos, iListCount) + i_Correct(iCorrectNeg, iNeg, iListCount)
+    End Function
+
+    Private Function i_TableWeight(ByVal iStrengthTake1 As Integer) As Integer
+        'The weight as SaveEmotionLookupTable writes it
+        If iStrengthTake1 >= 0 Then Return iStrengthTake1 + 1
+        Return iStrengthTake1 - 1
+    End Function
+
+    Private Function i_OptimiseWeights(ByRef iTextList() As Integer, ByVal iListCount As Integer, ByVal bKeepChanges As Boolean, Optional ByRef swReport As System.IO.StreamWriter = Nothing) As Integer
+        'Tries adding and subtracting 1 from the weight of each dictionary word found in the texts. A change that raises the number
+        'right is reported and, with bKeepChanges, kept, passing again until none helps (each kept change raises the number, so this ends).
+        'Returns the number right at the end.
+        Dim iWordFreq(igEmotionWordCount) As Integer
+        Dim iRight, iNewRight, iWord, iChange As Integer
+        Dim bImproved As Boolean
+        iRight = i_RightForTexts(iTextList, iListCount, , iWordFreq)
+        Do
+            bImproved = False
+            For iWord = 1 To igEmotionWordCount
+                If iWordFreq(iWord) > 0 Then
+                    For iChange = 1 To -1 Step -2
+                        igEmotionWordStrengthTake1(iWord) += iChange
+                        iNewRight = i_RightForTexts(iTextList, iListCount)
+                        If iNewRight > iRight Then
+                            If Not swReport Is Nothing Then swReport.WriteLine(sgEmotionWord(iWord) & vbTab & i_TableWeight(igEmotionWordStrengthTake1(iWord) - iChange) & vbTab & i_TableWeight(igEmotionWordStrengthTake1(iWord)) & vbTab & iRight & vbTab & iNewRight)
+                            If bKeepChanges Then
+                                iRight = iNewRight
+                                bImproved = True
+                                Exit For
+                            End If
+                        End If
+                        igEmotionWordStrengthTake1(iWord) -= iChange
+                    Next
+                End If
+            Next
+        Loop While bImproved
+        Return iRight
+    End Function
+
+    Function i_TestEmotionDictionaryWeights(ByVal sCodedFile As String, ByVal sReportFile As String, ByVal bPreloadData As Boolean) As Integer
+        'Lists in sReportFile each +1 or -1 change to one word's weight that raises the number of strengths scored right; the weights
+        'are left as they were. Returns the number of such changes.
+        Dim iTextList() As Integer
+        Dim writer As New System.IO.StreamWriter(sReportFile, False)
+        MakeRandomOrderedListOfNumbers(iTextList, i_LoadCodedTexts(sCodedFile, bPreloadData))
+        writer.WriteLine("Word" & vbTab & "Weight" & vbTab & "New weight" & vbTab & "Strengths right" & vbTab & "Right with new weight")
+        i_OptimiseWeights(iTextList, igCodedTextCount, False, writer)
+        writer.Close()
+        Return System.IO.File.ReadAllLines(sReportFile).Length - 1
+    End Function
+
+    Sub OptimiseEmotionDictionaryWeights(ByVal sCodedFile As String, ByVal sOptimisedTable As String, ByVal bPreloadData As Boolean, ByRef iRightBefore As Integer, ByRef iRightAfter As Integer, ByRef iStrengths As Integer)
+        'Keeps the weight changes that help until none does and saves the table; the optimised weights stay in use.
+        'Right counts are of the iStrengths positive and negative strengths coded.
+        Dim iTextList() As Integer
+        MakeRandomOrderedListOfNumbers(iTextList, i_LoadCodedTexts(sCodedFile, bPreloadData))
+        iStrengths = 2 * igCodedTextCount
+        iRightBefore = i_RightForTexts(iTextList, igCodedTextCount)
+        iRightAfter = i_OptimiseWeights(iTextList, igCodedTextCount, True)
+        SaveEmotionLookupTable(sOptimisedTable)
+    End Sub
+
+    Function f_CrossValidateWeightOptimisation(ByVal sCodedFile As String, ByVal iFolds As Integer, ByVal iRuns As Integer, ByVal bPreloadData As Boolean, ByVal sReportFile As String, ByRef fWithin1 As Double, Optional ByRef frmSenti As frmSentiStrengthMain = Nothing) As Double
+        'Each run splits the texts at random into iFolds folds and scores each fold with the table's weights optimised on the other folds.
+        'Returns the share of held-out strengths scored right over all runs, fWithin1 the share within 1; the table's weights are restored.
+        Dim iOrder() As Integer
+        Dim iTrain(), iTest() As Integer
+        Dim iTextCount, iTrainCount, iTestCount, iRun, iFold, i As Integer
+        Dim iRight, iWithin1, iFoldRight, iFoldWithin1 As Integer
+        Dim writer As New System.IO.StreamWriter(sReportFile, False)
+        iTextCount = i_LoadCodedTexts(sCodedFile, bPreloadData)
+        ReDim iTrain(iTextCount)
+        ReDim iTest(iTextCount)
+        writer.WriteLine("Run" & vbTab & "Fold" & vbTab & "Texts" & vbTab & "Strengths right" & vbTab & "Strengths within 1")
+        For iRun = 1 To iRuns
+            MakeRandomOrderedListOfNumbers(iOrder, iTextCount)
+            For iFold = 1 To iFolds
+                If Not frmSenti Is Nothing Then
+                    frmSenti.sbpIteration.Text = "Run " & iRun & " of " & iRuns
+                    frmSenti.sbpFold.Text = "Fold " & iFold & " of " & iFolds
+                    Application.DoEvents()
+                End If
+                iTrainCount = 0
+                iTestCount = 0
+                For i = 1 To iTextCount
+                    If i Mod iFolds = iFold Mod iFolds Then
+                        iTestCount += 1
+                        iTest(iTestCount) = iOrder(i)
+                    Else
+                        iTrainCount += 1
+                        iTrain(iTrainCount) = iOrder(i)
+                    End If
+                Next
+                InitialiseEmotionDictionary(True)
+                i_OptimiseWeights(iTrain, iTrainCount, True)
+                iFoldRight = i_RightForTexts(iTest, iTestCount, iFoldWithin1)
+                writer.WriteLine(iRun & vbTab & iFold & vbTab & iTestCount & vbTab & iFoldRight & vbTab & iFoldWithin1)
+                iRight += iFoldRight
+                iWithin1 += iFoldWithin1
+            Next
+        Next
+        InitialiseEmotionDictionary(True)
+        fWithin1 = iWithin1 / (2 * iTextCount * iRuns)
+        f_CrossValidateWeightOptimisation = iRight / (2 * iTextCount * iRuns)
+        writer.WriteLine("Mean accuracy" & vbTab & f_CrossValidateWeightOptimisation & vbTab & "Mean within 1" & vbTab & fWithin1)
+        writer.Close()
+    End Function
+
+    Private Function b_SetBooleanOption(ByVal iOption As Integer, ByVal bValue As Boolean) As Boolean
+        'Sets the iOption-th on/off option of s_ListCurrentOptions and returns its previous value
+        Select Case iOption
+            Case 1 : b_SetBooleanOption = bgAllowMultiplePositiveWordsToIncreasePositiveEmotion : bgAllowMultiplePositiveWordsToIncreasePositiveEmotion = bValue
+            Case 2 : b_SetBooleanOption = bgAllowMultipleNegativeWordsToIncreaseNegativeEmotion : bgAllowMultipleNegativeWordsToIncreaseNegativeEmotion = bValue
+            Case 3 : b_SetBooleanOption = bgIgnoreNegativeEmotionInQuestionSentences : bgIgnoreNegativeEmotionInQuestionSentences = bValue
+            Case 4 : b_SetBooleanOption = bgCountNeutralEmotionsAsPositiveForEmphasis : bgCountNeutralEmotionsAsPositiveForEmphasis = bValue
+            Case 5 : b_SetBooleanOption = bgCountMultipleLettersAsEmotionBoosters : bgCountMultipleLettersAsEmotionBoosters = bValue
+            Case 6 : b_SetBooleanOption = bgNegatingWordsFlipEmotion : bgNegatingWordsFlipEmotion = bValue
+            Case 7 : b_SetBooleanOption = bgBoosterWordsIncreaseEmotion : bgBoosterWordsIncreaseEmotion = bValue
+            Case 8 : b_SetBooleanOption = bgMissCountsAsPlus2 : bgMissCountsAsPlus2 = bValue
+            Case 9 : b_SetBooleanOption = bgExclamationCountsAsPlus2 : bgExclamationCountsAsPlus2 = bValue
+            Case 10 : b_SetBooleanOption = bgCorrectSpellingsWithRepeatedLetter : bgCorrectSpellingsWithRepeatedLetter = bValue
+            Case 11 : b_SetBooleanOption = bgYouOrYourIsPlus2UnlessSentenceNegative : bgYouOrYourIsPlus2UnlessSentenceNegative = bValue
+            Case 12 : b_SetBooleanOption = bgUseEmoticons : bgUseEmoticons = bValue
+            Case 13 : b_SetBooleanOption = bgUseMultiplePunctuationExclamationMarks : bgUseMultiplePunctuationExclamationMarks = bValue
+            Case 14 : b_SetBooleanOption = bgUseIdiomLookupTable : bgUseIdiomLookupTable = bValue
+        End Select
+    End Function
+
+    Sub CrossValidateForEachOptionCombination(ByVal sCodedFile As String, ByVal iFolds As Integer, ByVal iRuns As Integer, ByVal bPreloadData As Boolean, ByVal sReportFile As String, Optional ByVal iOptionCount As Integer = 14, Optional ByRef frmSenti As frmSentiStrengthMain = Nothing)
+        'Cross-validates with each on/off combination of the first iOptionCount options of s_ListCurrentOptions, one line each:
+        'the options, tab separated, then the accuracy and within 1. The folds of the latest combination are in the " folds.txt" file.
+        Dim bSaved(iOptionCount) As Boolean
+        Dim iCombination, iOption As Integer
+        Dim fAccuracy, fWithin1 As Double
+        Dim writer As New System.IO.StreamWriter(sReportFile, False)
+        For iOption = 1 To iOptionCount
+            bSaved(iOption) = b_SetBooleanOption(iOption, False)
+        Next
+        For iCombination = 0 To CInt(2 ^ iOptionCount) - 1
+            For iOption = 1 To iOptionCount
+                b_SetBooleanOption(iOption, ((iCombination >> (iOption - 1)) And 1) = 1)
+            Next
+            If Not frmSenti Is Nothing Then frmSenti.sbpTask.Text = "Options " & iCombination + 1 & " of " & CInt(2 ^ iOptionCount)
+            fAccuracy = f_CrossValidateWeightOptimisation(sCodedFile, iFolds, iRuns, bPreloadData, s_ChopFileNameExtension(sReportFile) & " folds.txt", fWithin1, frmSenti)
+            writer.WriteLine(s_ListCurrentOptions().Replace(vbCrLf, vbTab) & vbTab & "Accuracy=" & fAccuracy & vbTab & "Within1=" & fWithin1)
+        Next
+        writer.Close()
+        For iOption = 1 To iOptionCount
+            b_SetBooleanOption(iOption, bSaved(iOption))
+        Next
+    End Sub
+#End Region
+
 End Module
