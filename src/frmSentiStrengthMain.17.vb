@@ -38,7 +38,7 @@ Partial Public Class frmSentiStrengthMain
         Dim iRuns As Integer
         Dim fAccuracy, fWithin1 As Double
         If sCodedFile = "" Then Exit Sub
-        iRuns = Val(InputBox("How many times to run the " & igTotalFolds & "-fold cross-validation?", , "1"))
+        iRuns = Val(InputBox("Runs of " & igTotalFolds & "-fold cross-validation?", , "1"))
         If iRuns < 1 Then Exit Sub
         sReportFile = s_ChopFileNameExtension(sCodedFile) & " cross-validation.txt"
         Me.Cursor = Cursors.WaitCursor
@@ -52,7 +52,7 @@ Partial Public Class frmSentiStrengthMain
         Dim sReportFile As String
         Dim iRuns As Integer
         If sCodedFile = "" Then Exit Sub
-        iRuns = Val(InputBox("How many times to run each " & igTotalFolds & "-fold cross-validation?", , "1"))
+        iRuns = Val(InputBox("Runs of each " & igTotalFolds & "-fold validation?", , "1"))
         If iRuns < 1 Then Exit Sub
         sReportFile = s_ChopFileNameExtension(sCodedFile) & " cross-validation by options.txt"
         Me.Cursor = Cursors.WaitCursor
@@ -62,7 +62,7 @@ Partial Public Class frmSentiStrengthMain
     End Sub
 
     Private Sub mnuSetNumberOfFolds_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSetNumberOfFolds.Click
-        Dim iFolds As Integer = Val(InputBox("Number of folds in cross-validation (2 or more)?", , CStr(igTotalFolds)))
+        Dim iFolds As Integer = Val(InputBox("Number of folds (2 or more)?", , CStr(igTotalFolds)))
         ' An empty or cancelled answer leaves the number unchanged.
         If iFolds >= 2 Then igTotalFolds = iFolds
     End Sub
