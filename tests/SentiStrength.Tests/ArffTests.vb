@@ -14,24 +14,6 @@ Public Class ArffTests
     Const ARFF_B As String = "@relation b" & vbLf & "@attribute good numeric" & vbLf & "@attribute fun numeric" & vbLf &
         "@attribute class numeric" & vbLf & "@data" & vbLf & "1,1,2" & vbLf & "0,0,-2" & vbLf
 
-    Private Function Attributes(ByVal sFile As String) As String()
-        Dim sNames As New List(Of String)
-        For Each sLine As String In File.ReadAllLines(sFile)
-            If sLine.StartsWith("@attribute ") Then sNames.Add(sLine.Split(" "c)(1))
-        Next
-        Return sNames.ToArray()
-    End Function
-
-    Private Function DataRows(ByVal sFile As String) As String()
-        Dim sRows As New List(Of String)
-        Dim bData As Boolean = False
-        For Each sLine As String In File.ReadAllLines(sFile)
-            If bData And sLine <> "" Then sRows.Add(sLine)
-            If sLine = "@data" Then bData = True
-        Next
-        Return sRows.ToArray()
-    End Function
-
     <Fact>
     Sub CombineTwoARFFs_AddsOnlyNewAttributesOfSecondFile()
         Dim sIn1 As String = TempFile("@relation a" & vbLf & "@attribute good numeric" & vbLf & "@attribute class numeric" & vbLf & "@data" & vbLf & "1,2" & vbLf & "0,-2" & vbLf, "a.arff")

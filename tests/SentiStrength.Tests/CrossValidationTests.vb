@@ -1,6 +1,3 @@
-Imports System.Linq
-Imports System.Text.RegularExpressions
-
 Public Class CrossValidationTests
 
     ' 24 rows: a unique id, two counts and a class of 1-3.

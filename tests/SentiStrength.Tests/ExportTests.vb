@@ -17,24 +17,6 @@ Public Class ExportTests
         sgSentiStrengthFolder = sOldFolder
     End Sub
 
-    Private Function Attributes(ByVal sFile As String) As String()
-        Dim sNames As New List(Of String)
-        For Each sLine As String In File.ReadAllLines(sFile)
-            If sLine.StartsWith("@attribute ") Then sNames.Add(sLine.Split(" "c)(1))
-        Next
-        Return sNames.ToArray()
-    End Function
-
-    Private Function DataRows(ByVal sFile As String) As String()
-        Dim sRows As New List(Of String)
-        Dim bData As Boolean = False
-        For Each sLine As String In File.ReadAllLines(sFile)
-            If bData And sLine <> "" Then sRows.Add(sLine)
-            If sLine = "@data" Then bData = True
-        Next
-        Return sRows.ToArray()
-    End Function
-
     ' The value of the named attribute in each row.
     Private Function Column(ByVal sFile As String, ByVal sName As String) As String()
         Dim iCol As Integer = Array.IndexOf(Attributes(sFile), sName)

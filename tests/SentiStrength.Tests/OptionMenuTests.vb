@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ' File, Sentiment Analysis Options, Reporting Options: each item sets its global, and the scoring follows it.
 Public Class OptionMenuTests
 

@@ -28,6 +28,25 @@ Module TestHelpers
         End Try
     End Sub
 
+    ' The attribute names, and the data rows, of an ARFF file.
+    Function Attributes(ByVal sFile As String) As String()
+        Dim sNames As New List(Of String)
+        For Each sLine As String In File.ReadAllLines(sFile)
+            If sLine.StartsWith("@attribute ") Then sNames.Add(sLine.Split(" "c)(1))
+        Next
+        Return sNames.ToArray()
+    End Function
+
+    Function DataRows(ByVal sFile As String) As String()
+        Dim sRows As New List(Of String)
+        Dim bData As Boolean = False
+        For Each sLine As String In File.ReadAllLines(sFile)
+            If bData And sLine <> "" Then sRows.Add(sLine)
+            If sLine = "@data" Then bData = True
+        Next
+        Return sRows.ToArray()
+    End Function
+
     Function NewForm() As frmSentiStrengthMain
         Return New frmSentiStrengthMain()
     End Function
