@@ -1,8 +1,6 @@
 ' The Sentiment Strength Analysis menu's file jobs: every text of a file through the engine.
 Public Class ClassifyFileTests
 
-    Shared ReadOnly sDataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
-
     Sub New()
         sgSentiStrengthFolder = sDataFolder
         InitialiseGlobalVariablesNeededForEmotionDetection()

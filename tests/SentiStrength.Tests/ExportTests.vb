@@ -1,8 +1,6 @@
 ' Export for data mining: texts to ARFF feature vectors, read back by the program's own ARFF jobs.
 Public Class ExportTests
     Implements IDisposable
-
-    Shared ReadOnly sDataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
     ReadOnly sOldFolder As String = sgSentiStrengthFolder
     ReadOnly frm As frmSentiStrengthMain
 

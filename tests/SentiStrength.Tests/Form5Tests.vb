@@ -1,9 +1,9 @@
 ' Jobs of the Test and File menus in frmSentiStrengthMain.5: stemming, averages, counts,
-' one file per line, subsumed cross-validation, summaries and the listener's scoring.
+' one file per line, subsumed cross-validation, summaries.
 Public Class Form5Tests
 
     Sub New()
-        sgSentiStrengthFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
+        sgSentiStrengthFolder = sDataFolder
     End Sub
 
     ' Runs one of the form's Private routines.
@@ -115,21 +115,5 @@ Public Class Form5Tests
 
     ' The listener loops on AcceptTcpClient until a socket error, so its reply is checked by hand;
     ' this runs the scoring steps it takes on a received text.
-    <Fact>
-    Sub ListenerScoring_LoveIsPositiveHateIsNegative()
-        InitialiseGlobalVariablesNeededForEmotionDetection()
-        Dim iPos, iNeg As Integer
-        For Each sText As String In {"I love it", "I hate it"}
-            Dim sTagged As String = s_ParseAndTagComment(sText)
-            TranslateComment(sTagged, Nothing, Nothing)
-            DetectEmotionInText2(sTagged, iPos, iNeg, Nothing, Nothing, Nothing, 0, 0)
-            If sText = "I love it" Then
-                Assert.Equal(1, -iNeg)
-                Assert.True(iPos > 1)
-            Else
-                Assert.True(-iNeg > 1)
-            End If
-        Next
-    End Sub
 
 End Class

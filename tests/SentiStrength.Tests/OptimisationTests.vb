@@ -1,8 +1,6 @@
 ' Weight optimisation and its cross-validation on a few coded texts; the table's weights are reloaded after each test.
 Public Class OptimisationTests
 
-    Shared ReadOnly sDataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
-
     Sub New()
         sgSentiStrengthFolder = sDataFolder
         InitialiseGlobalVariablesNeededForEmotionDetection()

@@ -1,8 +1,6 @@
 ' File, Sentiment Analysis Options, Reporting Options: each item sets its global, and the scoring follows it.
 Public Class OptionMenuTests
 
-    Shared ReadOnly sDataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
-
     Sub New()
         sgSentiStrengthFolder = sDataFolder
         InitialiseGlobalVariablesNeededForEmotionDetection()
@@ -33,12 +31,16 @@ Public Class OptionMenuTests
         For i As Integer = 0 To items.GetUpperBound(0)
             Dim mnu As MenuItem = items(i, 0)
             Dim bWas As Boolean = GlobalField(items(i, 1)).GetValue(Nothing)
-            Assert.Equal(bWas, mnu.Checked)
-            mnu.PerformClick()
-            Assert.Equal(Not bWas, mnu.Checked)
-            Assert.Equal(mnu.Checked, GlobalField(items(i, 1)).GetValue(Nothing))
-            mnu.PerformClick()
-            Assert.Equal({bWas, bWas}, {mnu.Checked, GlobalField(items(i, 1)).GetValue(Nothing)})
+            Try
+                Assert.Equal(bWas, mnu.Checked)
+                mnu.PerformClick()
+                Assert.Equal(Not bWas, mnu.Checked)
+                Assert.Equal(mnu.Checked, GlobalField(items(i, 1)).GetValue(Nothing))
+                mnu.PerformClick()
+                Assert.Equal({bWas, bWas}, {mnu.Checked, GlobalField(items(i, 1)).GetValue(Nothing)})
+            Finally
+                GlobalField(items(i, 1)).SetValue(Nothing, bWas)
+            End Try
         Next
     End Sub
 
@@ -113,6 +115,7 @@ Public Class OptionMenuTests
     <InlineData("bgUseIdiomLookupTable", "I am over the moon", 3, -1, 1, -1)>
     <InlineData("bgIgnoreBoosterWordsAfterNegatives", "not very very good", 1, -3, 3, -1)>
     <InlineData("bgCorrectRepeatedLetters", "gooood", 3, -1, 1, -1)>
+    <InlineData("bgIgnoreNegativeEmotionInQuestionSentences", "Are you sad?", 1, -1, 1, -3)>
     Sub SentimentOption_SwitchesItsRule(ByVal sGlobal As String, ByVal sText As String, ByVal iPosOn As Integer, ByVal iNegOn As Integer, ByVal iPosOff As Integer, ByVal iNegOff As Integer)
         Dim bWas As Boolean = GlobalField(sGlobal).GetValue(Nothing)
         Try

@@ -124,4 +124,14 @@ Public Class ResultsTests
         Assert.Equal(New Integer() {1, 3, 5, 7}, iBoundaries)
     End Sub
 
+    <Fact>
+    Sub CalculateAccuracy_FromCorrectTabPredictionList()
+        Dim sFile As String = TempFile("Correct" & vbTab & "Predicted" & vbLf & "1" & vbTab & "1" & vbLf & "2" & vbTab & "2" & vbLf & "3" & vbTab & "2" & vbLf & "3" & vbTab & "3" & vbLf)
+        Dim sOut As String = sFile & " stats.txt"
+        CalculateAccuracyCorrMPEAcc1FromCorrectTabPredictionFile(sFile, sOut, False)
+        Dim sReport As String = File.ReadAllText(sOut)
+        Assert.Contains("Accuracy: 3 as percentage of 4", sReport)
+        Assert.Contains("Accuracy within 1 class: 4 as percentage of 4", sReport)
+    End Sub
+
 End Class

@@ -3,6 +3,9 @@
 ' Shared by the tests: temporary files and a form whose message boxes close by themselves.
 Module TestHelpers
 
+    ' The shipped tables, copied beside the test assembly; every test that scores texts points the engine at them.
+    Friend ReadOnly sDataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SentStrength_Data") & "/"
+
     Function TempFile(ByVal sContents As String, Optional ByVal sName As String = "input.txt") As String
         Dim sFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(sFolder)

@@ -29,8 +29,7 @@ Public Class TextConversionTests
         Dim sFile As String = TempFile("1" & vbTab & "x" & vbLf & "2" & vbTab & "y" & vbLf & "1" & vbTab & "z" & vbLf & "none" & vbLf)
         Using frm As frmSentiStrengthMain = NewForm()
             Dim sResult As String = frm.s_CountNumbersInEachCategory(sFile)
-            Assert.Contains("1: 2", sResult)
-            Assert.Contains("2: 1", sResult)
+            Assert.Equal({"1: 2", "2: 1"}, sResult.Split({vbNewLine}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s).ToArray())
             Assert.Equal("", frm.s_CountNumbersInEachCategory(TempFile("no tab" & vbLf)))
         End Using
     End Sub
