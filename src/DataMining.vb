@@ -8,6 +8,7 @@ Partial Module DataMining
     Public Const CLASSIFY_SCALE As Integer = 2
     Public Const CLASSIFY_BINARY As Integer = 3
     Public Const CLASSIFY_TRINARY As Integer = 4
+    Public Const CLASSIFY_TRIPADVISOR As Integer = 5
 
     Public sgWkaMachineLearningCommand As String = "java -jar -Xmx4096m WekaMachineLearning.jar "
     Public sgSVMLightLearnCommand As String = "svm_multiclass_learn -c 5000 -v 0 "

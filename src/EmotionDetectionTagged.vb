@@ -55,7 +55,7 @@ Module EmotionDetectionTagged
     Public igCorrectWordMax As Integer
 
     ''' <summary>
-    ''' Must end with a backslash, because file names are appended to it with no separator.
+    ''' Must end with a separator (\ or /), because file names are appended to it with no separator.
     ''' </summary>
     Public sgSentiStrengthFolder As String = "C:\SentStrength_Data\"
 
@@ -1543,6 +1543,12 @@ Module EmotionDetectionTagged
         Return sbPlain.ToString
     End Function
 
+    Function s_TagAndTranslate(ByVal sText As String) As String
+        Dim sTaggedText As String = s_ParseAndTagComment(sText)
+        TranslateComment(sTaggedText, Nothing, Nothing)
+        Return sTaggedText
+    End Function
+
     Function s_ClassifyTextAndReport(ByVal sText As String, Optional ByRef iPositive As Integer = 0, Optional ByRef iNegative As Integer = 0) As String
         'Tags, translates and scores a plain text; returns what the report options ask for, tab separated, in the order of s_ReportColumnNames
         Dim sTaggedText As String
@@ -1551,8 +1557,7 @@ Module EmotionDetectionTagged
         Dim sReport As String = ""
 
         InitialiseGlobalVariablesNeededForEmotionDetection()
-        sTaggedText = s_ParseAndTagComment(sText)
-        TranslateComment(sTaggedText, Nothing, Nothing)
+        sTaggedText = s_TagAndTranslate(sText)
         DetectEmotionInText2(sTaggedText, iPositive, iNegative, sRationale, sTranslation)
         If bgReportSentimentStrengthClassifications Then sReport &= vbTab & iPositive & vbTab & iNegative
         If bgReportTranslation Then sReport &= vbTab & sTranslation.Trim
@@ -1582,12 +1587,6 @@ Module EmotionDetectionTagged
     Private igCodedNegative() As Integer
     Private igCodedTextCount As Integer
     Private bgCodedTextTagged As Boolean
-
-    Private Function s_TagAndTranslate(ByVal sText As String) As String
-        Dim sTaggedText As String = s_ParseAndTagComment(sText)
-        TranslateComment(sTaggedText, Nothing, Nothing)
-        Return sTaggedText
-    End Function
 
     Private Function i_LoadCodedTexts(ByVal sCodedFile As String, ByVal bPreloadData As Boolean) As Integer
         'Reads a header line, then lines of correct positive<tab>correct negative<tab>text; returns the number of texts
@@ -1631,7 +1630,7 @@ Module EmotionDetectionTagged
         Return i_Correct(iCorrectPos, iPos, iListCount) + i_Correct(iCorrectNeg, iNeg, iListCount)
     End Function
 
-    Private Function i_TableWeight(ByVal iStrengthTake1 As Integer) As Integer
+    Function i_TableWeight(ByVal iStrengthTake1 As Integer) As Integer
         'The weight as SaveEmotionLookupTable writes it
         If iStrengthTake1 >= 0 Then Return iStrengthTake1 + 1
         Return iStrengthTake1 - 1
@@ -1650,6 +1649,8 @@ Module EmotionDetectionTagged
             For iWord = 1 To igEmotionWordCount
                 If iWordFreq(iWord) > 0 Then
                     For iChange = 1 To -1 Step -2
+                        'Weights stay within the table's -5 to 5
+                        If Math.Abs(igEmotionWordStrengthTake1(iWord) + iChange) > 4 Then Continue For
                         igEmotionWordStrengthTake1(iWord) += iChange
                         iNewRight = i_RightForTexts(iTextList, iListCount)
                         If iNewRight > iRight Then

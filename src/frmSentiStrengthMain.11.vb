@@ -292,7 +292,7 @@ Partial Public Class frmSentiStrengthMain
         For i As Integer = 1 To igEmotionWordCount
             If igEmotionWordFreq(i) > 0 Then
                 ' Undoes the load offset as SaveEmotionLookupTable does
-                If igEmotionWordStrengthTake1(i) >= 0 Then iStrength = igEmotionWordStrengthTake1(i) + 1 Else iStrength = igEmotionWordStrengthTake1(i) - 1
+                iStrength = i_TableWeight(igEmotionWordStrengthTake1(i))
                 swOut.WriteLine(sgEmotionWord(i) & vbTab & iStrength & vbTab & igEmotionWordFreq(i))
                 iStrengthUses(iStrength + 5) += igEmotionWordFreq(i)
             End If

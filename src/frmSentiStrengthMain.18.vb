@@ -1,9 +1,6 @@
 Partial Public Class frmSentiStrengthMain
     Inherits System.Windows.Forms.Form
 
-    ' The TripAdvisor choice of Export as, beside the CLASSIFY_ codes of DataMining.
-    Public Const CLASSIFY_TRIPADVISOR As Integer = 5
-
     Private Sub mnuExportArffAsBinary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExportArffAsBinary.Click
         mnuExportArffAsBinary.Checked = Not mnuExportArffAsBinary.Checked
         If mnuExportArffAsBinary.Checked = True Then
@@ -119,8 +116,7 @@ Partial Public Class frmSentiStrengthMain
         Do While Not sLine Is Nothing
             If b_ReadArffClassOfLine(sLine, iClassType, sClass, sText) Then
                 ReDim iFreq(igEmotionWordCount)
-                sTagged = s_ParseAndTagComment(sText)
-                TranslateComment(sTagged, Nothing, Nothing)
+                sTagged = s_TagAndTranslate(sText)
                 DetectEmotionInText2(sTagged, iPositive, iNegative, sRationale, sTranslation, iFreq)
                 WriteArffRow(swArff, iFreq, igEmotionWordCount, sClass)
             End If
@@ -173,8 +169,7 @@ Partial Public Class frmSentiStrengthMain
                 End If
                 sTextClass(1, iTexts) = sClass(1)
                 sTextClass(2, iTexts) = sClass(2)
-                sTagged = s_ParseAndTagComment(sText)
-                TranslateComment(sTagged, Nothing, Nothing)
+                sTagged = s_TagAndTranslate(sText)
                 ReDim iGram(100)
                 iGrams = 0
                 iStart = 0

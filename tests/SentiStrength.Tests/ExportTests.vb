@@ -54,7 +54,7 @@ Public Class ExportTests
     Sub ExportAll_WritesThreeFilesAndMergedOneWithAllLengths()
         Dim sIn As String = TempFile("2" & vbTab & "so good" & vbLf & "-4" & vbTab & "so bad" & vbLf, "texts.txt")
         Dim sBase As String = sIn.Substring(0, sIn.Length - 4)
-        Dim sFiles As String = frm.ExportAllNgramArffs(sIn, frmSentiStrengthMain.CLASSIFY_TRIPADVISOR, True, True, False)
+        Dim sFiles As String = frm.ExportAllNgramArffs(sIn, CLASSIFY_TRIPADVISOR, True, True, False)
         For Each sSuffix As String In {"_words", "_bigrams", "_trigrams", "_1-3grams"}
             Assert.Contains(sBase & sSuffix & ".arff", sFiles)
         Next
@@ -92,7 +92,7 @@ Public Class ExportTests
         Dim sTexts As String = "-4" & vbTab & "a" & vbLf & "0" & vbTab & "b" & vbLf & "2" & vbTab & "c" & vbLf & "x" & vbTab & "d" & vbLf & "e" & vbLf
         Assert.Equal({"-1", "1"}, Column(Export(sTexts, 1, 1, CLASSIFY_BINARY), "sentiment_class"))
         Assert.Equal({"-1", "0", "1"}, Column(Export(sTexts, 1, 1, CLASSIFY_TRINARY), "sentiment_class"))
-        Dim sTrip As String = Export(sTexts, 1, 1, frmSentiStrengthMain.CLASSIFY_TRIPADVISOR)
+        Dim sTrip As String = Export(sTexts, 1, 1, CLASSIFY_TRIPADVISOR)
         Assert.Equal({"1", "3", "4"}, Column(sTrip, "sentiment_class"))
         Assert.Contains("@attribute sentiment_class {1,2,3,4,5}", File.ReadAllLines(sTrip))
         ' With no Export as choice, positive and negative columns give two files.
