@@ -1,5 +1,5 @@
 ' Jobs of the Test and File menus in frmSentiStrengthMain.5: stemming, averages, counts,
-' one file per line, subsumed cross-validation, summaries.
+' one file per line, subsumed cross-validation, summaries and the listener.
 Public Class Form5Tests
 
     Sub New()
@@ -113,7 +113,37 @@ Public Class Form5Tests
         Assert.Contains("Accuracy: 8 as percentage of 8", File.ReadAllText(Path.Combine(Path.GetDirectoryName(sIn), "b stats.txt")))
     End Sub
 
-    ' The listener loops on AcceptTcpClient until a socket error, so its reply is checked by hand;
-    ' this runs the scoring steps it takes on a received text.
+    ' The listener never returns, so it runs on a background thread of its own, on 127.0.0.1 only.
+    <Fact>
+    Sub Listener_RepliesWithStrengthsAndNeutralForEmptyRequest()
+        Dim probe As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim iPort As Integer = CType(probe.LocalEndpoint, System.Net.IPEndPoint).Port
+        probe.Stop()
+        Dim listener As New Threading.Thread(Sub() CallForm("TCPListenForTextAndSendSentiment", "127.0.0.1", iPort)) With {.IsBackground = True}
+        listener.Start()
+        Assert.Equal("<output>" & vbCrLf & vbTab & "<positive>3</positive>" & vbCrLf & vbTab & "<negative>1</negative>" & vbCrLf & "</output>", s_AskListener(iPort, "<input>I love it</input>"))
+        Assert.Contains("<negative>4</negative>", s_AskListener(iPort, "<input>I hate it</input>"))
+        Assert.Contains("<positive>1</positive>" & vbCrLf & vbTab & "<negative>1</negative>", s_AskListener(iPort, ""))
+    End Sub
+
+    Private Shared Function s_AskListener(ByVal iPort As Integer, ByVal sRequest As String) As String
+        Dim client As New System.Net.Sockets.TcpClient
+        For iTry As Integer = 1 To 100
+            Try
+                client.Connect("127.0.0.1", iPort)
+                Exit For
+            Catch ex As System.Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Dim stream As System.Net.Sockets.NetworkStream = client.GetStream()
+        Dim bytes() As Byte = System.Text.Encoding.ASCII.GetBytes(sRequest)
+        stream.Write(bytes, 0, bytes.Length)
+        client.Client.Shutdown(System.Net.Sockets.SocketShutdown.Send)
+        Dim sReply As String = New StreamReader(stream).ReadToEnd()
+        client.Close()
+        Return sReply
+    End Function
 
 End Class
