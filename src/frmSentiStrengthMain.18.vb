@@ -239,8 +239,8 @@ Partial Public Class frmSentiStrengthMain
 
     ''' <summary>
     ''' Reads a line rating TAB text, or positive TAB negative TAB text for CLASSIFY_POS_NEG (class 1
-    ''' positive, class 2 negative). Binary and trinary take the sign of the rating, binary skipping
-    ''' 0; TripAdvisor maps -4,-2,0,2,4 to 1..5. False for a line to skip: too few columns or a rating
+    ''' positive, class 2 the negative strength without its sign, 1..5, given as -1..-5 or 1..5).
+    ''' Binary and trinary take the sign of the rating, binary skipping 0; TripAdvisor maps -4,-2,0,2,4 to 1..5. False for a line to skip: too few columns or a rating
     ''' that is not a number (a header line).
     ''' </summary>
     Public Function b_ReadArffClassOfLine(ByVal sLine As String, ByVal iClassType As Integer, ByRef sClass() As String, ByRef sText As String) As Boolean
@@ -254,7 +254,7 @@ Partial Public Class frmSentiStrengthMain
         Select Case iClassType
             Case CLASSIFY_POS_NEG
                 sClass(1) = CStr(iRating)
-                sClass(2) = CStr(CInt(Val(sCols(1))))
+                sClass(2) = CStr(Math.Abs(CInt(Val(sCols(1)))))
             Case CLASSIFY_BINARY
                 If iRating = 0 Then Return False
                 sClass(1) = CStr(Math.Sign(iRating))
@@ -268,13 +268,11 @@ Partial Public Class frmSentiStrengthMain
         Return True
     End Function
 
-    Private Function s_ArffClassValues(ByVal iClassType As Integer, ByVal iClassCol As Integer) As String
+    Private Function s_ArffClassValues(ByVal iClassType As Integer) As String
         Select Case iClassType
-            Case CLASSIFY_POS_NEG
-                If iClassCol = 1 Then Return "{1,2,3,4,5}" Else Return "{-5,-4,-3,-2,-1}"
+            Case CLASSIFY_POS_NEG, CLASSIFY_TRIPADVISOR : Return "{1,2,3,4,5}"
             Case CLASSIFY_BINARY : Return "{-1,1}"
             Case CLASSIFY_TRINARY : Return "{-1,0,1}"
-            Case CLASSIFY_TRIPADVISOR : Return "{1,2,3,4,5}"
             Case Else : Return "{-4,-3,-2,-1,0,1,2,3,4}"
         End Select
     End Function
@@ -303,7 +301,7 @@ Partial Public Class frmSentiStrengthMain
             For i = 1 To iAttributes
                 swArff(k).WriteLine("@attribute " & s_ArffName(sAttributeName(i)) & " numeric")
             Next i
-            swArff(k).WriteLine("@attribute sentiment_class " & s_ArffClassValues(iClassType, k))
+            swArff(k).WriteLine("@attribute sentiment_class " & s_ArffClassValues(iClassType))
             swArff(k).WriteLine()
             swArff(k).WriteLine("@data")
             sFiles &= sFile & vbCrLf

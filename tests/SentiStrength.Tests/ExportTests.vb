@@ -37,6 +37,11 @@ Public Class ExportTests
         Assert.Contains("love", File.ReadAllText(sArff & ".ig.txt"))
         ConvertArffToSVMlightWithoutLoadingIntoMemory(sArff, sArff & ".svm")
         Assert.Equal({"3 1:1 2:1 3:1 5:3 ", "-2 1:1 3:1 4:1 5:3 "}, File.ReadAllLines(sArff & ".svm"))
+        ' A negative file with a -5 text is read back too.
+        Dim sIn As String = TempFile("1" & vbTab & "-5" & vbTab & "I hate it" & vbLf & "3" & vbTab & "-1" & vbTab & "I love it" & vbLf)
+        frm.ExportNgramsAsArff(sIn, 1, 1, CLASSIFY_POS_NEG, True, True, False, sIn)
+        CalculateInformationGainOfFeatures(sIn & "_neg.arff", sIn & ".ig.txt")
+        Assert.Contains("hate", File.ReadAllText(sIn & ".ig.txt"))
     End Sub
 
     <Fact>
@@ -95,12 +100,13 @@ Public Class ExportTests
         Dim sTrip As String = Export(sTexts, 1, 1, CLASSIFY_TRIPADVISOR)
         Assert.Equal({"1", "3", "4"}, Column(sTrip, "sentiment_class"))
         Assert.Contains("@attribute sentiment_class {1,2,3,4,5}", File.ReadAllLines(sTrip))
-        ' With no Export as choice, positive and negative columns give two files.
-        Dim sIn As String = TempFile("3" & vbTab & "-1" & vbTab & "nice" & vbLf & "1" & vbTab & "-4" & vbTab & "awful" & vbLf)
+        ' With no Export as choice, positive and negative columns give two files; the negative
+        ' strength loses its sign whether it is written -4 or 4.
+        Dim sIn As String = TempFile("3" & vbTab & "-1" & vbTab & "nice" & vbLf & "1" & vbTab & "-4" & vbTab & "awful" & vbLf & "2" & vbTab & "5" & vbTab & "worst" & vbLf)
         frm.ExportNgramsAsArff(sIn, 1, 1, CLASSIFY_POS_NEG, True, True, False, sIn)
-        Assert.Equal({"3", "1"}, Column(sIn & "_pos.arff", "sentiment_class"))
-        Assert.Equal({"-1", "-4"}, Column(sIn & "_neg.arff", "sentiment_class"))
-        Assert.Contains("@attribute sentiment_class {-5,-4,-3,-2,-1}", File.ReadAllLines(sIn & "_neg.arff"))
+        Assert.Equal({"3", "1", "2"}, Column(sIn & "_pos.arff", "sentiment_class"))
+        Assert.Equal({"1", "4", "5"}, Column(sIn & "_neg.arff", "sentiment_class"))
+        Assert.Contains("@attribute sentiment_class {1,2,3,4,5}", File.ReadAllLines(sIn & "_neg.arff"))
     End Sub
 
     <Fact>
