@@ -412,8 +412,8 @@ Partial Friend Module DataMining
         Dim iCount() As Integer
         Dim fAttributeValueProb As Double
 
-        ' Each attribute can hold at most 1000 distinct values here, indexed from 1.
-        ReDim iAttributeValue(1000)
+        ' An attribute has at most one distinct value per case, indexed from 1.
+        ReDim iAttributeValue(iDataCount)
         ReDim fIG(iAttributeCount)
         CalculateClassesAndEntropyOfData(iData, iAttributeCount, iDataCount, iClass, iFirstClass, iLastClass, fOverallEntropy)
 

@@ -64,6 +64,15 @@ Public Class ArffTests
         Dim sCor() As String = File.ReadAllLines(sIn & ".cor")
         Assert.Contains("0.962250" & vbTab & "@attribute good numeric", sCor)
         Assert.Contains("-0.962250" & vbTab & "@attribute bad numeric", sCor)
+        ' A count with a different value in each of 1001 rows splits the classes fully.
+        Dim iData(2, 1001) As Integer
+        For i As Integer = 1 To 1001
+            iData(1, i) = i
+            iData(2, i) = i Mod 2
+        Next
+        Dim fIG() As Double
+        InformationGainBetweenAttributesAndClass(iData, 2, 1001, fIG)
+        Assert.Equal(1.0, fIG(1), 5)
     End Sub
 
     <Fact>
