@@ -451,7 +451,7 @@ Partial Module DataMining
         Dim srIn As System.IO.StreamReader
         Dim swOut As System.IO.StreamWriter
         Dim sLine As String
-        Dim fTotalaAcc(3) As Double
+        Dim fTotalaAcc(4) As Double
         Dim sData() As String
         Dim sRawData As String, iTab, iSecondTab As Integer
         Dim sInputfileTemp, sMethodTemp, sPolarityTemp, sDataTemp As String
@@ -475,10 +475,11 @@ Partial Module DataMining
                         iSecondTab = sRawData.IndexOf(vbTab, iTab + 1)
                         iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
                         iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
-                        ' Keeps the group's first row from its fourth tab onwards, tab included,
-                        ' so columns 0 to 3 are replaced by the four averages.
+                        iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
+                        ' Keeps the group's first row from its fifth tab onwards, tab included,
+                        ' so columns 0 to 4 are replaced by the five averages.
                         sRawData = sRawData.Substring(iSecondTab)
-                        swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & sRawData)
+                        swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
                     End If
                     sInputfileTemp = sData(5)
                     sMethodTemp = sData(6)
@@ -489,6 +490,7 @@ Partial Module DataMining
                     fTotalaAcc(1) = 0
                     fTotalaAcc(2) = 0
                     fTotalaAcc(3) = 0
+                    fTotalaAcc(4) = 0
                     sRawData = sLine
                 End If
                 iEntries += 1
@@ -496,6 +498,7 @@ Partial Module DataMining
                 fTotalaAcc(1) += Val(sData(1))
                 fTotalaAcc(2) += Val(sData(2))
                 fTotalaAcc(3) += Val(sData(3))
+                fTotalaAcc(4) += Val(sData(4))
             End If
             sLine = srIn.ReadLine()
         End While
@@ -505,8 +508,9 @@ Partial Module DataMining
             iSecondTab = sRawData.IndexOf(vbTab, iTab + 1)
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
+            iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             sRawData = sRawData.Substring(iSecondTab)
-            swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & sRawData)
+            swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
         End If
         swOut.Close()
         srIn.Close()

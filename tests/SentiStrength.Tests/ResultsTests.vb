@@ -58,7 +58,8 @@ Public Class ResultsTests
         AverageSummariseMLAccuracyFromRawResultsAll(sFile, sFile & ".out")
         Dim sLines() As String = File.ReadAllLines(sFile & ".out")
         Assert.Equal(3, sLines.Length)
-        Assert.Equal("2" & vbTab & "0.7000" & vbTab & "0.3000" & vbTab & "0.6000" & vbTab & "0.9500" & vbTab & "0.3000" & vbTab & "SMO" & vbTab & "250" & vbTab & "r.txt" & vbTab & "d.arff", sLines(1))
+        ' All five measures are averaged, the percentage error (0.3 and 0.1) too.
+        Assert.Equal("2" & vbTab & "0.7000" & vbTab & "0.3000" & vbTab & "0.6000" & vbTab & "0.9500" & vbTab & "0.2000" & vbTab & "SMO" & vbTab & "250" & vbTab & "r.txt" & vbTab & "d.arff", sLines(1))
         Assert.StartsWith("1" & vbTab & "0.5000", sLines(2))
     End Sub
 
