@@ -58,10 +58,13 @@ Partial Friend Module DataMining
 
         LoadArffAttributes(srArff, sAttributes, iAttributes)
         Dim swNew As New IO.StreamWriter(sNewArffFile)
-        PrintSelectedAttributes(sAttributes, iAttributes, bDeleteColArray, swNew, False)
-        PrintSelectedDataAndOptionalDeletedCols(srArff, bDeleteColArray, iAttributes, swNew, False, False)
-        swNew.Close()
-        srArff.Close()
+        Try
+            PrintSelectedAttributes(sAttributes, iAttributes, bDeleteColArray, swNew, False)
+            PrintSelectedDataAndOptionalDeletedCols(srArff, bDeleteColArray, iAttributes, swNew, False, False)
+        Finally
+            swNew.Close()
+            srArff.Close()
+        End Try
 
         LogRemovedFeatures(sAttributes, iAttributes, bDeleteColArray, s_ChopFileNameExtension(sNewArffFile) + " log.txt")
         If bSilent = False Then
@@ -101,10 +104,14 @@ Partial Friend Module DataMining
             ' each data row. It is then written back after all the others in both, keeping header
             ' and data in the same order.
             bColsToDelete(iColToMove) = True
-            PrintSelectedAttributes(s_Attributes, i_Attributes, bColsToDelete, swArff, False)
-            swArff.WriteLine(s_Attributes(iColToMove))
-            PrintSelectedDataAndOptionalDeletedCols(srArff, bColsToDelete, i_Attributes, swArff, True, Not bSilent)
-            swArff.Close()
+            Try
+                PrintSelectedAttributes(s_Attributes, i_Attributes, bColsToDelete, swArff, False)
+                swArff.WriteLine(s_Attributes(iColToMove))
+                PrintSelectedDataAndOptionalDeletedCols(srArff, bColsToDelete, i_Attributes, swArff, True, Not bSilent)
+            Finally
+                swArff.Close()
+                srArff.Close()
+            End Try
         Else
             ' The writer must be closed before the file can be deleted. This removes the header
             ' already written to it when the move is cancelled.
@@ -134,9 +141,13 @@ Partial Friend Module DataMining
 
             Dim bColsToDelete(i_Attributes) As Boolean
             bColsToDelete(iColToRemove) = True
-            PrintSelectedAttributes(s_Attributes, i_Attributes, bColsToDelete, swArff, Not bSilent)
-            PrintSelectedData(srArff, bColsToDelete, i_Attributes, swArff, Not bSilent)
-            swArff.Close()
+            Try
+                PrintSelectedAttributes(s_Attributes, i_Attributes, bColsToDelete, swArff, Not bSilent)
+                PrintSelectedData(srArff, bColsToDelete, i_Attributes, swArff, Not bSilent)
+            Finally
+                swArff.Close()
+                srArff.Close()
+            End Try
         Else
             swArff.Close()
             IO.File.Delete(sNewArffFile)
@@ -167,11 +178,13 @@ Partial Friend Module DataMining
         Dim bDeleteAttribute2() As Boolean
         PrintNonDuplicateAttributes(sAttributes1, iAttributes1, sAttributes2, iAttributes2, bVerbose, bDeleteAttribute2, swArffOut)
 
-        PrintDataWithoutDuplicates(srArff1, srArff2, bDeleteAttribute2, iAttributes2, swArffOut)
-
-        srArff1.Close()
-        srArff2.Close()
-        swArffOut.Close()
+        Try
+            PrintDataWithoutDuplicates(srArff1, srArff2, bDeleteAttribute2, iAttributes2, swArffOut)
+        Finally
+            srArff1.Close()
+            srArff2.Close()
+            swArffOut.Close()
+        End Try
     End Sub
 
     Sub PrintSelectedDataAndInsertBlanksBeforeFinalAttributes(ByRef srArff As IO.StreamReader, ByRef bDelete() As Boolean, ByVal iAttributesCount As Integer, ByRef swOutput As IO.StreamWriter, ByVal bVerbose As Boolean, ByVal iMissingAttributesCount As Integer, ByVal bHoldPenultimateAttribute As Boolean, ByVal bHoldFinalAttribute As Boolean)

@@ -501,10 +501,11 @@ Partial Module DataMining
     Public Sub ReadFirstIntegerInEveryLine(ByRef sFile As String, ByRef iValue() As Integer, ByRef iCount As Integer)
         Dim i As Integer
         Dim sLine As String
+        Dim sr As System.IO.StreamReader
         Try
 
 
-            Dim sr As New System.IO.StreamReader(sFile)
+            sr = New System.IO.StreamReader(sFile)
 
             sLine = sr.ReadLine
             Do While sLine IsNot Nothing
@@ -521,6 +522,7 @@ Partial Module DataMining
 
             sr.Close()
         Catch ex As Exception
+            If Not sr Is Nothing Then sr.Close()
             If MsgBox("Could not open/read/close file " & vbNewLine & sFile & vbNewLine & ex.Message & vbNewLine & "Continue?", MsgBoxStyle.YesNoCancel, "ReadFirstIntegerInEveryLine") <> MsgBoxResult.Yes Then End
         End Try
     End Sub

@@ -49,6 +49,9 @@ Partial Module DataMining
         LoadArffAttributes(sr, sAttributes, iAttributeCount)
         If iAttributeCount < 1 Then
             MsgBox("File seems to be empty! No attributes found!")
+            sr.Close()
+            swNew.Close()
+            swLog.Close()
             Return
         End If
         iDataCount -= iAttributeCount
@@ -255,6 +258,8 @@ Partial Module DataMining
         LoadArffAttributes(sr, sAttributes, iAttributeCount)
         If iAttributeCount < 1 Then
             MsgBox("File seems to be empty! No attributes found!" & vbCrLf & sInputArff)
+            sr.Close()
+            swNew.Close()
             Return
         End If
 
@@ -302,6 +307,8 @@ Partial Module DataMining
             LoadArffAttributes(sr, sAttributes, iAttributeCount)
             If iAttributeCount < 1 Then
                 MsgBox("File seems to be empty! No attributes found!" & vbCrLf & sInputParallelArff)
+                sr.Close()
+                swNew.Close()
                 Return
             End If
             iDataCount -= iAttributeCount
