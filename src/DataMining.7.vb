@@ -50,6 +50,7 @@ Partial Module DataMining
                 ElseIf sResultSplit(0).IndexOf(".arff") > 0 Then
                     iIndex += 1
                     ExtractCrossValidationInfoFromFileName(sLine, fAlpha(iIndex), iFeatures(iIndex), iFileNum(iIndex))
+                    sFilename(iIndex) = sLine
                     ' Expects two more lines after the .arff line, and the second must hold at
                     ' least 8 characters. Substring(8) removes the length of the "Scheme: " label
                     ' matched elsewhere.
