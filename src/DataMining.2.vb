@@ -577,9 +577,10 @@ Partial Friend Module DataMining
             End While
 
         Catch ex As Exception
-            ' After an exception the arrays keep the rows loaded so far, and the method returns
-            ' normally.
+            ' As with a row of the wrong length, a row that cannot be read ends the program, so no
+            ' caller goes on with partly filled arrays.
             MsgBox("Error reading data at row " & iCase & " and col " & iAttribute & vbCrLf & ex.Message, , "LoadArffData_Multi")
+            End
         End Try
     End Sub
 End Module
