@@ -63,6 +63,7 @@ Partial Module DataMining
         Do While sLine IsNot Nothing AndAlso iRow < iClasses
 
             sLine = srIn.ReadLine
+            If sLine Is Nothing Then Exit Do
             iRow += 1
 
             If 1 = 1 Then
