@@ -102,9 +102,8 @@ Partial Public Class frmSentiStrengthMain
                                                     ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iNumberOfFiles As Integer, ByVal iStep As Integer, _
                                                     ByVal fAlpha As Double, ByVal iFeatureSelectionMethod As Integer)
 
-        ' Opened in append mode, so an existing batch file of this name keeps its earlier commands
-        ' and the new ones follow them.
-        Dim sbfBatch As New IO.StreamWriter(sBatchCommandsFile, True)
+        ' An existing batch file of this name is overwritten, so a rerun holds only its own commands.
+        Dim sbfBatch As New IO.StreamWriter(sBatchCommandsFile)
 
         Dim iFile As Integer
         Dim iNow As Integer
@@ -238,11 +237,13 @@ Partial Public Class frmSentiStrengthMain
         InitialiseSlangLookupTable(False)
         InitialiseDictionary(bgOpenFilesInUTF8, False)
 
+        Dim server As System.Net.Sockets.TcpListener = Nothing
+        Dim client As System.Net.Sockets.TcpClient = Nothing
         Try
             Dim ipAddress As System.Net.IPAddress = System.Net.IPAddress.Parse(sIP)
 
             ' The listener binds to this single address, not to all interfaces.
-            Dim server As New System.Net.Sockets.TcpListener(ipAddress, iPort)
+            server = New System.Net.Sockets.TcpListener(ipAddress, iPort)
 
             ' Enter the listening loop. 
             server.Start()
@@ -257,7 +258,7 @@ Partial Public Class frmSentiStrengthMain
                 ' Perform a blocking call to accept requests. 
                 ' You could also user server.AcceptSocket() here. 
 
-                Dim client As System.Net.Sockets.TcpClient = server.AcceptTcpClient()
+                client = server.AcceptTcpClient()
                 adataToReceive = Nothing
                 Dim sbDataToReceive As New System.Text.StringBuilder(1000)
 
@@ -279,8 +280,6 @@ Partial Public Class frmSentiStrengthMain
                     If stream.CanRead AndAlso stream.DataAvailable Then
                         'read more data
                         i_DataRead = stream.Read(bytes, 0, bytes.Length)
-                        adataToReceive = System.Text.Encoding.ASCII.GetString(bytes, 0, i_DataRead)
-                        sbDataToReceive.Append(adataToReceive)
                     Else
 
                         i_DataRead = 0
@@ -327,6 +326,10 @@ Partial Public Class frmSentiStrengthMain
 
         Catch ex As System.Net.Sockets.SocketException
             MsgBox("SocketException: " & ex.Message)
+        Finally
+            ' Whatever ends the loop, the port and the current client are let go.
+            If Not client Is Nothing Then client.Close()
+            If Not server Is Nothing Then server.Stop()
         End Try
     End Sub
 
@@ -353,8 +356,8 @@ Partial Public Class frmSentiStrengthMain
         sbfStats.WriteLine(sLine & vbTab & "Words" & vbTab & "Chars")
         sLine = srRaw.ReadLine 'First line of data
         While Not sLine Is Nothing
-            ' Blank lines are dropped, not copied to the output.
-            If sLine <> "" Then
+            ' Blank lines, and lines without the text column, are dropped, not copied to the output.
+            If sLine <> "" AndAlso UBound(sLine.Split(vbTab)) >= iTextCol Then
                 astrAll = sLine.Split(vbTab)
 
                 'deal with any internal double spaces
@@ -463,7 +466,8 @@ Partial Public Class frmSentiStrengthMain
         sLine = srRaw.ReadLine 'First line of data
         Dim iLineNum As Integer
         While Not sLine Is Nothing
-            If sLine <> "" Then
+            ' Blank lines, and lines without a third column, get no file.
+            If sLine <> "" AndAlso UBound(sLine.Split(vbTab)) >= 2 Then
                 astrAll = sLine.Split(vbTab)
                 'make new filename
                 iLineNum += 1

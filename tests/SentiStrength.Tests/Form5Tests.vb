@@ -125,6 +125,8 @@ Public Class Form5Tests
         Assert.Equal("<output>" & vbCrLf & vbTab & "<positive>3</positive>" & vbCrLf & vbTab & "<negative>1</negative>" & vbCrLf & "</output>", s_AskListener(iPort, "<input>I love it</input>"))
         Assert.Contains("<negative>4</negative>", s_AskListener(iPort, "<input>I hate it</input>"))
         Assert.Contains("<positive>1</positive>" & vbCrLf & vbTab & "<negative>1</negative>", s_AskListener(iPort, ""))
+        ' The first 1025 bytes fill one read and "ve lo" comes in a second: taken once, it holds no "love".
+        Assert.Contains("<positive>1</positive>", s_AskListener(iPort, "<input>" & String.Concat(Enumerable.Repeat("a. ", 339)) & " ve lo</input>"))
     End Sub
 
     Private Shared Function s_AskListener(ByVal iPort As Integer, ByVal sRequest As String) As String
