@@ -33,10 +33,10 @@ Partial Public Class frmSentiStrengthMain
         sColumnNames = s_ListColumnHeaders(sInputFile, 0)
         Dim iTextCol As Integer
         ' Columns are entered 1-based; they are reduced by one when passed on, so an entry of 0
-        ' becomes -1 and means the column is not used.
-        iTextCol = CInt(InputBox("Which column contains the text?" & vbCrLf & sColumnNames, , "20"))
+        ' becomes -1 and means the column is not used. Cancel or a non-number ends the tool.
+        If Not Integer.TryParse(InputBox("Which column contains the text?" & vbCrLf & sColumnNames, , "20"), iTextCol) Then Exit Sub
         Dim iRatingCol As Integer
-        iRatingCol = CInt(InputBox("Which column contains the rating/sentiment?" & vbCrLf & sColumnNames, , "17"))
+        If Not Integer.TryParse(InputBox("Which column contains the rating/sentiment?" & vbCrLf & sColumnNames, , "17"), iRatingCol) Then Exit Sub
         Dim fMinRating As Double
         ' Val returns 0 for text that does not start with a number.
         fMinRating = CDbl(Val(InputBox("What is the minimum rating/sentiment allowed?", , "10")))
@@ -87,11 +87,12 @@ Partial Public Class frmSentiStrengthMain
         If iFilterlength >= 0 Then sShortFilter = sFilterText.Substring(0, iFilterlength) & "-etc." Else sShortFilter = sFilterText
 
         Do
-            ' In VB a Dim inside a loop keeps its value between iterations, and the worker only
-            ' adds to these counts, so after a repeat the message includes earlier files.
-            Dim iLinesUsed As Integer 'number of lines with text and a rating that is not empty
-            Dim iMaleLinesUsed As Integer 'number of lines with text and a rating that is not empty
-            Dim iFemaleLinesUsed As Integer 'number of lines with text and a rating that is not empty
+            ' The worker only adds to these counts, so they start at zero for each file and the
+            ' message reports that file alone.
+            Dim iLinesUsed As Integer = 0 'number of lines with text and a rating that is not empty
+            Dim iMaleLinesUsed As Integer = 0 'number of lines with text and a rating that is not empty
+            Dim iFemaleLinesUsed As Integer = 0 'number of lines with text and a rating that is not empty
+            iQuestionsTotal = 0
             Dim sMaleOFile As String
             Dim sFemaleOFile As String
 
@@ -113,10 +114,10 @@ Partial Public Class frmSentiStrengthMain
 
             If iGenderChoice = 3 Then
                 ' Choice 3 runs the conversion twice, once for MALE and once for FEMALE, writing
-                ' _M and _F files. Both runs add to iQuestionsTotal, so that total counts each
-                ' input line twice.
+                ' _M and _F files. Both runs read the same lines, so only the first adds to
+                ' iQuestionsTotal.
                 ConvertTabDelimitedToSentiStrength(sInputFile, iTextCol - 1, iRatingCol - 1, iFilterColumn - 1, iSplitColumn - 1, iUserNameColumn - 1, fMinRating, fMaxRating, sFilterText, sFemaleNamesFile, sMaleNamesFile, MALE, iOutputType, s_ChopFileNameExtension(sOutputFile) & "_M.txt", iMaleLinesUsed, iQuestionsTotal)
-                ConvertTabDelimitedToSentiStrength(sInputFile, iTextCol - 1, iRatingCol - 1, iFilterColumn - 1, iSplitColumn - 1, iUserNameColumn - 1, fMinRating, fMaxRating, sFilterText, sFemaleNamesFile, sMaleNamesFile, FEMALE, iOutputType, s_ChopFileNameExtension(sOutputFile) & "_F.txt", iFemaleLinesUsed, iQuestionsTotal)
+                ConvertTabDelimitedToSentiStrength(sInputFile, iTextCol - 1, iRatingCol - 1, iFilterColumn - 1, iSplitColumn - 1, iUserNameColumn - 1, fMinRating, fMaxRating, sFilterText, sFemaleNamesFile, sMaleNamesFile, FEMALE, iOutputType, s_ChopFileNameExtension(sOutputFile) & "_F.txt", iFemaleLinesUsed, 0)
                 Me.Cursor = Cursors.Default
                 Me.Text = Application.ProductName
                 If MsgBox("Finished! " & iMaleLinesUsed & " male results and " & iFemaleLinesUsed & " female results  out of " & iQuestionsTotal & " saved in " & sOutputFile & " [M/F]" & vbCrLf & vbCrLf & _
