@@ -128,9 +128,11 @@ Partial Public Class frmSentiStrengthMain
         ' Always False here, matching the dialog title and the noheaderline option in the
         ' generated commands.
         Dim bInputFileHasHeaderLine As Boolean = False
-        ' Cancelling an InputBox returns an empty string, which Val turns into 0.
+        ' Cancelling an InputBox returns an empty string, which Val turns into 0; no folds ends the
+        ' tool.
         Dim iSentimentAnalysisType As Integer = Val(InputBox("Which type of sentiment analysis? 1=dual, 2=scale, 3=binary, 4=trinary", "", "2"))
         Dim iFolds As Integer = Val(InputBox("How many folds should be used?", "", "10"))
+        If iFolds < 1 Then Exit Sub
         Dim iReplications As Integer = Val(InputBox("How many replications of the " & iFolds & "-folds?", "", "30"))
         ' The type, fold count and replication count chosen once are reused for every further
         ' file.
@@ -147,8 +149,8 @@ Partial Public Class frmSentiStrengthMain
 
     Public Sub SplitPlainTextFileIntoKRandomNfolds(ByRef sFileName As String, ByVal bFileHasHeaderLine As Boolean, ByVal iSentimentAnalysisType As Integer, ByVal iFoldsCount As Integer, ByVal iReplications As Integer)
         Dim iLines As Integer = i_CountLinesInFile(sFileName)
-        ' With fewer lines than folds, neither fold files nor batch files are written.
-        If iLines < iFoldsCount Then Exit Sub
+        ' With no folds, or fewer lines than folds, neither fold files nor batch files are written.
+        If iFoldsCount < 1 OrElse iLines < iFoldsCount Then Exit Sub
         ' Index 0 holds any header line; the extra slot takes the final Nothing read.
         Dim sLine(iLines + 1) As String
         Dim rRand(iLines + 1) As Double

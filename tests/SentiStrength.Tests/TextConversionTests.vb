@@ -156,6 +156,10 @@ Public Class TextConversionTests
         Dim sPrefix As String = sIn.Substring(0, sIn.Length - 4) & "_1"
         Using frm As frmSentiStrengthMain = NewForm()
             frm.SplitPlainTextFileIntoKRandomNfolds(sIn, False, 4, 2, 1)
+            ' A cancelled folds prompt gives 0 folds: nothing is written.
+            Dim sNoFolds As String = TempFile("1" & vbTab & "a" & vbLf, "data.txt")
+            frm.SplitPlainTextFileIntoKRandomNfolds(sNoFolds, False, 4, 0, 1)
+            Assert.False(File.Exists(sNoFolds.Substring(0, sNoFolds.Length - 4) & "ML.bat"))
         End Using
         Dim sEval() As String = File.ReadAllLines(sPrefix & "eval1.txt").Concat(File.ReadAllLines(sPrefix & "eval2.txt")).OrderBy(Function(s) s).ToArray()
         Assert.Equal(File.ReadAllLines(sIn).OrderBy(Function(s) s).ToArray(), sEval)
