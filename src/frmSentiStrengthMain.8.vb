@@ -179,25 +179,29 @@ Partial Public Class frmSentiStrengthMain
 
         'open file 2 and the output file, then read line by line filtering out file 1 lines
         Dim sr As New System.IO.StreamReader(sFileName2ToCopy)
-        Dim srFiltered As New System.IO.StreamWriter(sFilteredFileName)
+        Dim srFiltered As System.IO.StreamWriter = Nothing
         Dim sLine As String
         Dim nFilteredLinesCount As Integer
-        sLine = sr.ReadLine
-        Do Until sLine Is Nothing
-            ' Empty lines are never copied, whatever File 1 holds.
-            If sLine <> "" Then
-                ' A trie position below 1 means the line was not found in File 1, so only those
-                ' lines are written. Each copy of a repeated line in File 2 is written.
-                If i_GetTriePositionForString(sLine, sTermsInTrie, nCountInTrie, nFirstCharIndex, nLastPosUsedInTrie, False) < 1 Then
-                    srFiltered.WriteLine(sLine)
-                    nFilteredLinesCount += 1
-                End If
-            End If
+        Try
+            srFiltered = New System.IO.StreamWriter(sFilteredFileName)
             sLine = sr.ReadLine
-        Loop
-
-        sr.Close()
-        srFiltered.Close()
+            Do Until sLine Is Nothing
+                ' Empty lines are never copied, whatever File 1 holds.
+                If sLine <> "" Then
+                    ' A trie position below 1 means the line was not found in File 1, so only those
+                    ' lines are written. Each copy of a repeated line in File 2 is written.
+                    If i_GetTriePositionForString(sLine, sTermsInTrie, nCountInTrie, nFirstCharIndex, nLastPosUsedInTrie, False) < 1 Then
+                        srFiltered.WriteLine(sLine)
+                        nFilteredLinesCount += 1
+                    End If
+                End If
+                sLine = sr.ReadLine
+            Loop
+        Finally
+            ' Closed however the copy ends, so neither file is left open.
+            sr.Close()
+            If Not srFiltered Is Nothing Then srFiltered.Close()
+        End Try
         MsgBox(nFilteredLinesCount & " lines from " & sFileName2ToCopy & " but not " & sFileName1ToIgnore & " saved to " & sFilteredFileName)
     End Sub
 
