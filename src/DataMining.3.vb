@@ -65,7 +65,9 @@ Partial Module DataMining
             Application.DoEvents()
             Application.DoEvents()
 
-            ' Rows and attributes are 1-based. Attributes absent from a sparse line stay 0.
+            ' Rows and attributes are 1-based. Attributes absent from a sparse line stay 0. The
+            ' label takes one more column, after the highest attribute index.
+            iAttributeCount += 1
             ReDim iData(iAttributeCount, iDataCount)
             iDataCount = 0
 
@@ -84,9 +86,9 @@ Partial Module DataMining
                             iValue = CInt(Val(sDataCols(iCol).Substring(iColon + 1)))
                             iData(iValueIndex, iDataCount) = iValue
                         End If
-                        ' The leading label field is stored at column iAttributeCount of the row.
-                        iData(iAttributeCount, iDataCount) = CInt(Val(sDataCols(0)))
                     Next iCol
+                    ' The leading label field is stored at column iAttributeCount of the row.
+                    iData(iAttributeCount, iDataCount) = CInt(Val(sDataCols(0)))
                 End If
                 sDataLine = srSVMLight.ReadLine
             End While

@@ -75,6 +75,13 @@ Public Class CrossValidationTests
     End Sub
 
     <Fact>
+    Sub MakeSVMLightWithTopNFeatures_KeepsHighestFeatureAndLabelOfLineWithoutFeatures()
+        Dim sIn As String = TempFile("2 1:1 3:2" & vbLf & "-2 2:1" & vbLf & "1" & vbLf, "in")
+        MakeSVMLightWithTopNFeatures(sIn, 5, FEATURE_SELECTION_INFORMATION_GAIN, sIn & ".out")
+        Assert.Equal({"2 1:1 3:2 ", "-2 2:1 ", "1 "}, File.ReadAllLines(sIn & ".out"))
+    End Sub
+
+    <Fact>
     Sub ConvertArffToSVMlight_LabelFirstThenNonZeroColumns()
         Dim sArff As String = TempFile("@relation t" & vbLf & "@attribute a numeric" & vbLf & "@attribute b numeric" & vbLf & "@attribute c numeric" & vbLf & "@attribute class numeric" & vbLf & "@data" & vbLf & "0,3,0,1" & vbLf & vbLf & "2,0,1,3" & vbLf, "x.arff")
         ConvertArffToSVMlightWithoutLoadingIntoMemory(sArff, sArff & ".svm")
