@@ -208,6 +208,8 @@ Partial Module DataMining
             ' quotient is rounded when it is stored as an Integer.
             iTotalJobsToDo = (1 + ((iMaxFeatures - iMinFeatures) / iStepFeatures)) * iTotalSetsOfFiles
         Else
+            ' A step of 0 makes the minimum feature count only.
+            If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
             iTotalJobsToDo = 1 + iTotalSetsOfFiles
         End If
 
@@ -235,9 +237,7 @@ Partial Module DataMining
                     MsgBox("Not done for svmlight yet, sorry")
                     Exit Sub
                 Else
-                    ' The fold count passed here is always 10; iTotalFolds only appears in the
-                    ' file name.
-                    Call MakeCrossValidationFilePairsFromLoadedARFF(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1, 10, iTextsToSelectEachTime, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromLoadedARFF(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1, iTotalFolds, iTextsToSelectEachTime, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -245,7 +245,7 @@ Partial Module DataMining
     End Sub
     ''' <summary>
     ''' Same as MakeCrossValidationFilePairsMultiplePreloadArff, but the data is loaded into four
-    ''' arrays by LoadARFF_Multi. The fold count is fixed at 10.
+    ''' arrays by LoadARFF_Multi.
     ''' </summary>
     Public Sub MakeCrossValidationFilePairsMultiplePreloadArff_HugeArff(ByRef sARffFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iAttributesCount, iData1(,), iData2(,), iData3(,), iData4(,), iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll As Integer
@@ -273,6 +273,8 @@ Partial Module DataMining
         If iStepFeatures > 0 Then
             iTotalJobsToDo = (1 + ((iMaxFeatures - iMinFeatures) / iStepFeatures)) * iTotalSetsOfFiles
         Else
+            ' A step of 0 makes the minimum feature count only.
+            If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
             iTotalJobsToDo = 1 + iTotalSetsOfFiles
         End If
 
@@ -290,16 +292,16 @@ Partial Module DataMining
                 System.Windows.Forms.Application.DoEvents()
 
                 If iFeatures = 0 Then
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 Else
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 End If
 
                 If bSVMLightFormat Then
                     MsgBox("Not done for svmlight yet, sorry")
                     Exit Sub
                 Else
-                    Call MakeCrossValidationFilePairsFromLoadedARFF_Multi(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll, 10, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromLoadedARFF_Multi(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll, iTotalFolds, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -307,25 +309,26 @@ Partial Module DataMining
     End Sub
 
     ''' <summary>
-    ''' Has no preloaded data: the input file is read again for every feature count and set. It
-    ''' always makes 10 folds, and iTotalFolds is not used.
+    ''' Has no preloaded data: the input file is read again for every feature count and set.
     ''' </summary>
     Public Sub MakeCrossValidationFilePairsMultiple(ByRef sFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iSet, iFeatures, iFeaturesStep, iFeaturesFinish As Integer
         Dim sFileBase As String
 
+        ' A step of 0 makes the minimum feature count only.
+        If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
         For iFeatures = iMinFeatures To iMaxFeatures Step iStepFeatures
             For iSet = 1 To iTotalSetsOfFiles
                 If iFeatures = 0 Then
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 Else
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 End If
 
                 If bSVMLightFormat Then
-                    Call MakeCrossValidationFilePairsFromSVMlight(sFileIn, 10, iFeatures, iFeatureSelectionMethod, sFileBase, swBatchCommandsAll)
+                    Call MakeCrossValidationFilePairsFromSVMlight(sFileIn, iTotalFolds, iFeatures, iFeatureSelectionMethod, sFileBase, swBatchCommandsAll)
                 Else
-                    Call MakeCrossValidationFilePairsFromARFF(sFileIn, 10, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromARFF(sFileIn, iTotalFolds, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -515,10 +518,10 @@ Partial Module DataMining
                     '  fold 1 from 1 ... 10
                     '  fold 2 from 11 ... 20
                     'NEW APPROACH ALWAYS GOES TO END BY SHIFTING START UP
-                    iMid = (iFold - 1) * (iDataCount - iTextsToSelectEachTime) / iTotalFolds
+                    iMid = 1 + (iFold - 1) * (iDataCount - iTextsToSelectEachTime) / Math.Max(iTotalFolds - 1, 1)
                     ' The window iMid..iEnd of permuted positions is marked as training (X1), and
                     ' every other position as eval (X2). Example, N=100, chunk 10, 10 folds: fold
-                    ' 1 gives 0..9, fold 2 gives 9..18, fold 10 gives 81..90.
+                    ' 1 gives 1..10, fold 2 gives 11..20, fold 10 gives 91..100.
                     iEnd = iMid + iTextsToSelectEachTime - 1
                     For iRowX = 1 To iMid - 1
                         bSelectedForX1(iRowSeq(iRowX)) = False

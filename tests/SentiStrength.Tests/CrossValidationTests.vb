@@ -75,6 +75,26 @@ Public Class CrossValidationTests
     End Sub
 
     <Fact>
+    Sub MakeCrossValidationFilePairsMultiplePreloadArff_WindowsOfRequestedFoldsAndStepZero()
+        ' 4 folds, each training on a window of 6 of the 24 rows; a feature step of 0 makes the
+        ' minimum feature count only.
+        Dim sArff As String = MakeArff()
+        Dim sBase As String = Path.GetDirectoryName(sArff) & "\data.arff"
+        WithDialogsClosed(Sub() MakeCrossValidationFilePairsMultiplePreloadArff(sArff, 4, 6, 5, 6, 0, FEATURE_SELECTION_INFORMATION_GAIN, 1, sBase, Nothing, Nothing, False, NewForm()))
+        Dim sFold As String = s_ChopFileNameExtension(sBase) & "_5_1 4fold"
+        Dim sAllTrain As New List(Of String)
+        For iFold As Integer = 1 To 4
+            Dim sTrain() As String = DataRows(sFold & "train" & iFold & ".arff")
+            Assert.Equal(6, sTrain.Length)
+            Assert.Equal(18, DataRows(sFold & "eval" & iFold & ".arff").Length)
+            sAllTrain.AddRange(sTrain)
+        Next
+        Assert.Equal(24, sAllTrain.Distinct().Count())
+        Assert.False(File.Exists(sFold & "train5.arff"))
+        Assert.False(File.Exists(s_ChopFileNameExtension(sBase) & "_6_1 4foldtrain1.arff"))
+    End Sub
+
+    <Fact>
     Sub MakeSVMLightWithTopNFeatures_KeepsHighestFeatureAndLabelOfLineWithoutFeatures()
         Dim sIn As String = TempFile("2 1:1 3:2" & vbLf & "-2 2:1" & vbLf & "1" & vbLf, "in")
         MakeSVMLightWithTopNFeatures(sIn, 5, FEATURE_SELECTION_INFORMATION_GAIN, sIn & ".out")
