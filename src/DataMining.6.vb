@@ -151,6 +151,7 @@ Partial Module DataMining
                 End If
             Else
                 RemoveSubsumedFeatures(sArffFileTrain, fAlpha, iFeatureSelectionMethod, sArffFileTrainPart2)
+                System.IO.File.Delete(sArffFileTrain)
                 System.Windows.Forms.Application.DoEvents()
             End If
 

@@ -155,4 +155,21 @@ Public Class CrossValidationTests
         Next
     End Sub
 
+    <Fact>
+    Sub MakeCrossValidationForSubsumed_NoFeatureCapStillDropsSubsumedFeatures()
+        ' "very~good" is on in one row only, so "good" subsumes it in every fold.
+        Dim sArff As String = "@relation s" & vbLf & "@attribute good numeric" & vbLf & "@attribute very~good numeric" & vbLf & "@attribute class numeric" & vbLf & "@data" & vbLf & "1,1,2" & vbLf
+        For i As Integer = 1 To 3
+            sArff &= "1,0,2" & vbLf & "0,0,-2" & vbLf
+        Next
+        sArff = TempFile(sArff & "0,0,-2" & vbLf, "s.arff")
+        Dim sBase As String = Path.GetDirectoryName(sArff) & "\_ 4fold0 0.020 1_"
+        Dim swBatch As New StreamWriter(sArff & ".bat")
+        WithDialogsClosed(Sub() MakeCrossValidationForSubsumed(sArff, 0.02, FEATURE_SELECTION_INFORMATION_GAIN, 0, 4, False, sBase, swBatch, NewForm()))
+        swBatch.Close()
+        For iFold As Integer = 1 To 4
+            Assert.Equal({"good", "class"}, Attributes(sBase & "train" & iFold & ".arff"))
+        Next
+    End Sub
+
 End Class
