@@ -484,6 +484,7 @@ Partial Module DataMining
         Dim iRow As Integer
         While Not sReadLine Is Nothing AndAlso iRow < iClasses
             sReadLine = sr.ReadLine()
+            If sReadLine Is Nothing Then Exit While
             iRow += 1
             sParts = sReadLine.Split(CStr(vbTab).ToCharArray)
             For iColumn As Integer = 1 To iClasses

@@ -24,70 +24,73 @@ Partial Module DataMining
 
         srIn = New IO.StreamReader(sArffBatchFileIn)
         swOut = New IO.StreamWriter(sSVMlightBatchFileOut)
-        sLine = srIn.ReadLine
-        While Not sLine Is Nothing
-            If sLine <> "" Then
-                iArffStart = sLine.IndexOf(" arffTrain ")
-                iArffEnd = sLine.IndexOf(" arffEval ")
-                iArffOut = sLine.IndexOf(""" results """)
-                ' All three markers must be present. A match at index 0 counts as missing, but the
-                ' command text always comes before them.
-                If iArffStart > 0 And iArffEnd > 0 And iArffOut > 0 Then
-                    ' Counts only lines that were converted. It is used only in the progress
-                    ' caption.
-                    iLine = iLine + 1
-                    'get input arff filename
-                    iArffStart = iArffStart + 11
-                    ' Example: for ... arffTrain "a.arff" arffEval "b.arff" results "r.txt" this
-                    ' gives "a.arff", and the quotes are trimmed on the next line.
-                    sArffInput = sLine.Substring(iArffStart, iArffEnd - iArffStart).Trim
-                    sArffInput = sArffInput.Trim(New Char() {""""c})
-                    sArffInput = sArffInput.Replace("\", "/")
-                    'get output arff filename
-                    iArffEnd = iArffEnd + 10
-                    ' iArffOut points at the closing quote of the eval name, so this takes "b.arff
-                    ' with only its opening quote, which the next line trims.
-                    sArffOutput = sLine.Substring(iArffEnd, iArffOut - iArffEnd).Trim
-                    sArffOutput = sArffOutput.Trim(New Char() {""""c})
-                    sArffOutput = sArffOutput.Replace("\", "/")
+        Try
+            sLine = srIn.ReadLine
+            While Not sLine Is Nothing
+                If sLine <> "" Then
+                    iArffStart = sLine.IndexOf(" arffTrain ")
+                    iArffEnd = sLine.IndexOf(" arffEval ")
+                    iArffOut = sLine.IndexOf(""" results """)
+                    ' All three markers must be present. A match at index 0 counts as missing, but the
+                    ' command text always comes before them.
+                    If iArffStart > 0 And iArffEnd > 0 And iArffOut > 0 Then
+                        ' Counts only lines that were converted. It is used only in the progress
+                        ' caption.
+                        iLine = iLine + 1
+                        'get input arff filename
+                        iArffStart = iArffStart + 11
+                        ' Example: for ... arffTrain "a.arff" arffEval "b.arff" results "r.txt" this
+                        ' gives "a.arff", and the quotes are trimmed on the next line.
+                        sArffInput = sLine.Substring(iArffStart, iArffEnd - iArffStart).Trim
+                        sArffInput = sArffInput.Trim(New Char() {""""c})
+                        sArffInput = sArffInput.Replace("\", "/")
+                        'get output arff filename
+                        iArffEnd = iArffEnd + 10
+                        ' iArffOut points at the closing quote of the eval name, so this takes "b.arff
+                        ' with only its opening quote, which the next line trims.
+                        sArffOutput = sLine.Substring(iArffEnd, iArffOut - iArffEnd).Trim
+                        sArffOutput = sArffOutput.Trim(New Char() {""""c})
+                        sArffOutput = sArffOutput.Replace("\", "/")
 
-                    ' Converted files are named from s_ChopFileNameExtension plus "_SVMlight". The
-                    ' commands below reuse these same strings, so the converter's output names and
-                    ' the command arguments must stay in step.
-                    sSVMlightInput = s_ChopFileNameExtension(sArffInput) & "_SVMlight"
-                    sSVMlightOutput = s_ChopFileNameExtension(sArffOutput) & "_SVMlight"
+                        ' Converted files are named from s_ChopFileNameExtension plus "_SVMlight". The
+                        ' commands below reuse these same strings, so the converter's output names and
+                        ' the command arguments must stay in step.
+                        sSVMlightInput = s_ChopFileNameExtension(sArffInput) & "_SVMlight"
+                        sSVMlightOutput = s_ChopFileNameExtension(sArffOutput) & "_SVMlight"
 
-                    Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffOutput, sSVMlightOutput)
-                    frmForm.Text = CStr(iLine) & " " & sArffOutput & " converted to SVM Light"
-                    ' DoEvents lets the form repaint, but it also lets other UI events run in the
-                    ' middle of the loop.
-                    System.Windows.Forms.Application.DoEvents()
-
-
-                    Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffInput, sSVMlightInput)
-                    frmForm.Text = CStr(iLine) & " " & sArffInput & " converted to SVM Light"
-                    System.Windows.Forms.Application.DoEvents()
+                        Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffOutput, sSVMlightOutput)
+                        frmForm.Text = CStr(iLine) & " " & sArffOutput & " converted to SVM Light"
+                        ' DoEvents lets the form repaint, but it also lets other UI events run in the
+                        ' middle of the loop.
+                        System.Windows.Forms.Application.DoEvents()
 
 
-                    ' The model and prediction names both come from the training file name, not
-                    ' the evaluation file.
-                    swOut.WriteLine("svm_multiclass_learn -c 5000 -v 0 """ & sSVMlightInput & """ """ & sSVMlightInput & "_model""")
-                    swOut.WriteLine("svm_multiclass_classify """ & sSVMlightOutput & """ """ & sSVMlightInput & "_model"" """ & sSVMlightInput & "_prediction""")
+                        Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffInput, sSVMlightInput)
+                        frmForm.Text = CStr(iLine) & " " & sArffInput & " converted to SVM Light"
+                        System.Windows.Forms.Application.DoEvents()
 
-                Else
-                    ' Any answer but Yes stops here. Both streams are closed and the lines already
-                    ' written stay in the output batch.
-                    If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", CType(MsgBoxStyle.YesNoCancel, MsgBoxStyle), Nothing) <> MsgBoxResult.Yes Then
-                        srIn.Close()
-                        swOut.Close()
-                        Exit Sub
+
+                        ' The model and prediction names both come from the training file name, not
+                        ' the evaluation file.
+                        swOut.WriteLine("svm_multiclass_learn -c 5000 -v 0 """ & sSVMlightInput & """ """ & sSVMlightInput & "_model""")
+                        swOut.WriteLine("svm_multiclass_classify """ & sSVMlightOutput & """ """ & sSVMlightInput & "_model"" """ & sSVMlightInput & "_prediction""")
+
+                    Else
+                        ' Any answer but Yes stops here. Both streams are closed and the lines already
+                        ' written stay in the output batch.
+                        If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", CType(MsgBoxStyle.YesNoCancel, MsgBoxStyle), Nothing) <> MsgBoxResult.Yes Then
+                            srIn.Close()
+                            swOut.Close()
+                            Exit Sub
+                        End If
                     End If
                 End If
-            End If
-            sLine = srIn.ReadLine
-        End While
-        srIn.Close()
-        swOut.Close()
+                sLine = srIn.ReadLine
+            End While
+        Finally
+            srIn.Close()
+            swOut.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Splits an SVMlight file into iTotalFolds train/eval pairs. Each non-empty line goes to the

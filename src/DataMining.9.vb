@@ -161,7 +161,6 @@ ByRef sArffFile As String)
                     ' A new attribute raises iAttributesCount, so an unchanged count means this
                     ' line is already in the trie.
                     i_GetTriePositionForString(sLine, sAttributes, AttributesLessPtr, iAttributesMorePtr, iAttributesCount, True)
-                    sAttributes(iAttributesCount) = sLine
                     If iOldAttributesCount = iAttributesCount Then MsgBox("Fatal error! Attribute found twice in file: " + sLine)
                 ElseIf iAttributesCount = 0 Then
                     If sHeader = "" Then
