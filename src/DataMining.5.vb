@@ -24,70 +24,73 @@ Partial Module DataMining
 
         srIn = New IO.StreamReader(sArffBatchFileIn)
         swOut = New IO.StreamWriter(sSVMlightBatchFileOut)
-        sLine = srIn.ReadLine
-        While Not sLine Is Nothing
-            If sLine <> "" Then
-                iArffStart = sLine.IndexOf(" arffTrain ")
-                iArffEnd = sLine.IndexOf(" arffEval ")
-                iArffOut = sLine.IndexOf(""" results """)
-                ' All three markers must be present. A match at index 0 counts as missing, but the
-                ' command text always comes before them.
-                If iArffStart > 0 And iArffEnd > 0 And iArffOut > 0 Then
-                    ' Counts only lines that were converted. It is used only in the progress
-                    ' caption.
-                    iLine = iLine + 1
-                    'get input arff filename
-                    iArffStart = iArffStart + 11
-                    ' Example: for ... arffTrain "a.arff" arffEval "b.arff" results "r.txt" this
-                    ' gives "a.arff", and the quotes are trimmed on the next line.
-                    sArffInput = sLine.Substring(iArffStart, iArffEnd - iArffStart).Trim
-                    sArffInput = sArffInput.Trim(New Char() {""""c})
-                    sArffInput = sArffInput.Replace("\", "/")
-                    'get output arff filename
-                    iArffEnd = iArffEnd + 10
-                    ' iArffOut points at the closing quote of the eval name, so this takes "b.arff
-                    ' with only its opening quote, which the next line trims.
-                    sArffOutput = sLine.Substring(iArffEnd, iArffOut - iArffEnd).Trim
-                    sArffOutput = sArffOutput.Trim(New Char() {""""c})
-                    sArffOutput = sArffOutput.Replace("\", "/")
+        Try
+            sLine = srIn.ReadLine
+            While Not sLine Is Nothing
+                If sLine <> "" Then
+                    iArffStart = sLine.IndexOf(" arffTrain ")
+                    iArffEnd = sLine.IndexOf(" arffEval ")
+                    iArffOut = sLine.IndexOf(""" results """)
+                    ' All three markers must be present. A match at index 0 counts as missing, but the
+                    ' command text always comes before them.
+                    If iArffStart > 0 And iArffEnd > 0 And iArffOut > 0 Then
+                        ' Counts only lines that were converted. It is used only in the progress
+                        ' caption.
+                        iLine = iLine + 1
+                        'get input arff filename
+                        iArffStart = iArffStart + 11
+                        ' Example: for ... arffTrain "a.arff" arffEval "b.arff" results "r.txt" this
+                        ' gives "a.arff", and the quotes are trimmed on the next line.
+                        sArffInput = sLine.Substring(iArffStart, iArffEnd - iArffStart).Trim
+                        sArffInput = sArffInput.Trim(New Char() {""""c})
+                        sArffInput = sArffInput.Replace("\", "/")
+                        'get output arff filename
+                        iArffEnd = iArffEnd + 10
+                        ' iArffOut points at the closing quote of the eval name, so this takes "b.arff
+                        ' with only its opening quote, which the next line trims.
+                        sArffOutput = sLine.Substring(iArffEnd, iArffOut - iArffEnd).Trim
+                        sArffOutput = sArffOutput.Trim(New Char() {""""c})
+                        sArffOutput = sArffOutput.Replace("\", "/")
 
-                    ' Converted files are named from s_ChopFileNameExtension plus "_SVMlight". The
-                    ' commands below reuse these same strings, so the converter's output names and
-                    ' the command arguments must stay in step.
-                    sSVMlightInput = s_ChopFileNameExtension(sArffInput) & "_SVMlight"
-                    sSVMlightOutput = s_ChopFileNameExtension(sArffOutput) & "_SVMlight"
+                        ' Converted files are named from s_ChopFileNameExtension plus "_SVMlight". The
+                        ' commands below reuse these same strings, so the converter's output names and
+                        ' the command arguments must stay in step.
+                        sSVMlightInput = s_ChopFileNameExtension(sArffInput) & "_SVMlight"
+                        sSVMlightOutput = s_ChopFileNameExtension(sArffOutput) & "_SVMlight"
 
-                    Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffOutput, sSVMlightOutput)
-                    frmForm.Text = CStr(iLine) & " " & sArffOutput & " converted to SVM Light"
-                    ' DoEvents lets the form repaint, but it also lets other UI events run in the
-                    ' middle of the loop.
-                    System.Windows.Forms.Application.DoEvents()
-
-
-                    Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffInput, sSVMlightInput)
-                    frmForm.Text = CStr(iLine) & " " & sArffInput & " converted to SVM Light"
-                    System.Windows.Forms.Application.DoEvents()
+                        Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffOutput, sSVMlightOutput)
+                        frmForm.Text = CStr(iLine) & " " & sArffOutput & " converted to SVM Light"
+                        ' DoEvents lets the form repaint, but it also lets other UI events run in the
+                        ' middle of the loop.
+                        System.Windows.Forms.Application.DoEvents()
 
 
-                    ' The model and prediction names both come from the training file name, not
-                    ' the evaluation file.
-                    swOut.WriteLine("svm_multiclass_learn -c 5000 -v 0 """ & sSVMlightInput & """ """ & sSVMlightInput & "_model""")
-                    swOut.WriteLine("svm_multiclass_classify """ & sSVMlightOutput & """ """ & sSVMlightInput & "_model"" """ & sSVMlightInput & "_prediction""")
+                        Call ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffInput, sSVMlightInput)
+                        frmForm.Text = CStr(iLine) & " " & sArffInput & " converted to SVM Light"
+                        System.Windows.Forms.Application.DoEvents()
 
-                Else
-                    ' Any answer but Yes stops here. Both streams are closed and the lines already
-                    ' written stay in the output batch.
-                    If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", CType(MsgBoxStyle.YesNoCancel, MsgBoxStyle), Nothing) <> MsgBoxResult.Yes Then
-                        srIn.Close()
-                        swOut.Close()
-                        Exit Sub
+
+                        ' The model and prediction names both come from the training file name, not
+                        ' the evaluation file.
+                        swOut.WriteLine("svm_multiclass_learn -c 5000 -v 0 """ & sSVMlightInput & """ """ & sSVMlightInput & "_model""")
+                        swOut.WriteLine("svm_multiclass_classify """ & sSVMlightOutput & """ """ & sSVMlightInput & "_model"" """ & sSVMlightInput & "_prediction""")
+
+                    Else
+                        ' Any answer but Yes stops here. Both streams are closed and the lines already
+                        ' written stay in the output batch.
+                        If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", CType(MsgBoxStyle.YesNoCancel, MsgBoxStyle), Nothing) <> MsgBoxResult.Yes Then
+                            srIn.Close()
+                            swOut.Close()
+                            Exit Sub
+                        End If
                     End If
                 End If
-            End If
-            sLine = srIn.ReadLine
-        End While
-        srIn.Close()
-        swOut.Close()
+                sLine = srIn.ReadLine
+            End While
+        Finally
+            srIn.Close()
+            swOut.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Splits an SVMlight file into iTotalFolds train/eval pairs. Each non-empty line goes to the
@@ -208,6 +211,8 @@ Partial Module DataMining
             ' quotient is rounded when it is stored as an Integer.
             iTotalJobsToDo = (1 + ((iMaxFeatures - iMinFeatures) / iStepFeatures)) * iTotalSetsOfFiles
         Else
+            ' A step of 0 makes the minimum feature count only.
+            If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
             iTotalJobsToDo = 1 + iTotalSetsOfFiles
         End If
 
@@ -235,9 +240,7 @@ Partial Module DataMining
                     MsgBox("Not done for svmlight yet, sorry")
                     Exit Sub
                 Else
-                    ' The fold count passed here is always 10; iTotalFolds only appears in the
-                    ' file name.
-                    Call MakeCrossValidationFilePairsFromLoadedARFF(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1, 10, iTextsToSelectEachTime, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromLoadedARFF(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1, iTotalFolds, iTextsToSelectEachTime, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -245,7 +248,7 @@ Partial Module DataMining
     End Sub
     ''' <summary>
     ''' Same as MakeCrossValidationFilePairsMultiplePreloadArff, but the data is loaded into four
-    ''' arrays by LoadARFF_Multi. The fold count is fixed at 10.
+    ''' arrays by LoadARFF_Multi.
     ''' </summary>
     Public Sub MakeCrossValidationFilePairsMultiplePreloadArff_HugeArff(ByRef sARffFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iAttributesCount, iData1(,), iData2(,), iData3(,), iData4(,), iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll As Integer
@@ -273,6 +276,8 @@ Partial Module DataMining
         If iStepFeatures > 0 Then
             iTotalJobsToDo = (1 + ((iMaxFeatures - iMinFeatures) / iStepFeatures)) * iTotalSetsOfFiles
         Else
+            ' A step of 0 makes the minimum feature count only.
+            If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
             iTotalJobsToDo = 1 + iTotalSetsOfFiles
         End If
 
@@ -290,16 +295,16 @@ Partial Module DataMining
                 System.Windows.Forms.Application.DoEvents()
 
                 If iFeatures = 0 Then
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 Else
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 End If
 
                 If bSVMLightFormat Then
                     MsgBox("Not done for svmlight yet, sorry")
                     Exit Sub
                 Else
-                    Call MakeCrossValidationFilePairsFromLoadedARFF_Multi(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll, 10, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromLoadedARFF_Multi(sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll, iTotalFolds, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -307,25 +312,26 @@ Partial Module DataMining
     End Sub
 
     ''' <summary>
-    ''' Has no preloaded data: the input file is read again for every feature count and set. It
-    ''' always makes 10 folds, and iTotalFolds is not used.
+    ''' Has no preloaded data: the input file is read again for every feature count and set.
     ''' </summary>
     Public Sub MakeCrossValidationFilePairsMultiple(ByRef sFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iSet, iFeatures, iFeaturesStep, iFeaturesFinish As Integer
         Dim sFileBase As String
 
+        ' A step of 0 makes the minimum feature count only.
+        If iStepFeatures = 0 Then iMaxFeatures = iMinFeatures : iStepFeatures = 1
         For iFeatures = iMinFeatures To iMaxFeatures Step iStepFeatures
             For iSet = 1 To iTotalSetsOfFiles
                 If iFeatures = 0 Then
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 Else
-                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & "10fold"
+                    sFileBase = s_ChopFileNameExtension(sFolderAndFileBaseOut) & "_" & CStr(iFeatures) & "_" & CStr(iSet) & " " & CStr(iTotalFolds) & "fold"
                 End If
 
                 If bSVMLightFormat Then
-                    Call MakeCrossValidationFilePairsFromSVMlight(sFileIn, 10, iFeatures, iFeatureSelectionMethod, sFileBase, swBatchCommandsAll)
+                    Call MakeCrossValidationFilePairsFromSVMlight(sFileIn, iTotalFolds, iFeatures, iFeatureSelectionMethod, sFileBase, swBatchCommandsAll)
                 Else
-                    Call MakeCrossValidationFilePairsFromARFF(sFileIn, 10, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
+                    Call MakeCrossValidationFilePairsFromARFF(sFileIn, iTotalFolds, iFeatures, iFeatureSelectionMethod, True, sFileBase, swBatchCommandsAll, swBatchCommandsSmoBayes, frmForm)
                 End If
             Next
         Next
@@ -515,10 +521,10 @@ Partial Module DataMining
                     '  fold 1 from 1 ... 10
                     '  fold 2 from 11 ... 20
                     'NEW APPROACH ALWAYS GOES TO END BY SHIFTING START UP
-                    iMid = (iFold - 1) * (iDataCount - iTextsToSelectEachTime) / iTotalFolds
+                    iMid = 1 + (iFold - 1) * (iDataCount - iTextsToSelectEachTime) / Math.Max(iTotalFolds - 1, 1)
                     ' The window iMid..iEnd of permuted positions is marked as training (X1), and
                     ' every other position as eval (X2). Example, N=100, chunk 10, 10 folds: fold
-                    ' 1 gives 0..9, fold 2 gives 9..18, fold 10 gives 81..90.
+                    ' 1 gives 1..10, fold 2 gives 11..20, fold 10 gives 91..100.
                     iEnd = iMid + iTextsToSelectEachTime - 1
                     For iRowX = 1 To iMid - 1
                         bSelectedForX1(iRowSeq(iRowX)) = False

@@ -75,6 +75,33 @@ Public Class CrossValidationTests
     End Sub
 
     <Fact>
+    Sub MakeCrossValidationFilePairsMultiplePreloadArff_WindowsOfRequestedFoldsAndStepZero()
+        ' 4 folds, each training on a window of 6 of the 24 rows; a feature step of 0 makes the
+        ' minimum feature count only.
+        Dim sArff As String = MakeArff()
+        Dim sBase As String = Path.GetDirectoryName(sArff) & "\data.arff"
+        WithDialogsClosed(Sub() MakeCrossValidationFilePairsMultiplePreloadArff(sArff, 4, 6, 5, 6, 0, FEATURE_SELECTION_INFORMATION_GAIN, 1, sBase, Nothing, Nothing, False, NewForm()))
+        Dim sFold As String = s_ChopFileNameExtension(sBase) & "_5_1 4fold"
+        Dim sAllTrain As New List(Of String)
+        For iFold As Integer = 1 To 4
+            Dim sTrain() As String = DataRows(sFold & "train" & iFold & ".arff")
+            Assert.Equal(6, sTrain.Length)
+            Assert.Equal(18, DataRows(sFold & "eval" & iFold & ".arff").Length)
+            sAllTrain.AddRange(sTrain)
+        Next
+        Assert.Equal(24, sAllTrain.Distinct().Count())
+        Assert.False(File.Exists(sFold & "train5.arff"))
+        Assert.False(File.Exists(s_ChopFileNameExtension(sBase) & "_6_1 4foldtrain1.arff"))
+    End Sub
+
+    <Fact>
+    Sub MakeSVMLightWithTopNFeatures_KeepsHighestFeatureAndLabelOfLineWithoutFeatures()
+        Dim sIn As String = TempFile("2 1:1 3:2" & vbLf & "-2 2:1" & vbLf & "1" & vbLf, "in")
+        MakeSVMLightWithTopNFeatures(sIn, 5, FEATURE_SELECTION_INFORMATION_GAIN, sIn & ".out")
+        Assert.Equal({"2 1:1 3:2 ", "-2 2:1 ", "1 "}, File.ReadAllLines(sIn & ".out"))
+    End Sub
+
+    <Fact>
     Sub ConvertArffToSVMlight_LabelFirstThenNonZeroColumns()
         Dim sArff As String = TempFile("@relation t" & vbLf & "@attribute a numeric" & vbLf & "@attribute b numeric" & vbLf & "@attribute c numeric" & vbLf & "@attribute class numeric" & vbLf & "@data" & vbLf & "0,3,0,1" & vbLf & vbLf & "2,0,1,3" & vbLf, "x.arff")
         ConvertArffToSVMlightWithoutLoadingIntoMemory(sArff, sArff & ".svm")
@@ -125,6 +152,23 @@ Public Class CrossValidationTests
             Assert.Equal(24, DataRows(sBase & "train3" & sExt).Length + DataRows(sBase & "eval3" & sExt).Length)
             Assert.Equal(Not bSVMlight, File.Exists(sBase & "train3.arff"))
             Assert.Equal(If(bSVMlight, 20, 10), File.ReadAllLines(sArff & ".bat").Length)
+        Next
+    End Sub
+
+    <Fact>
+    Sub MakeCrossValidationForSubsumed_NoFeatureCapStillDropsSubsumedFeatures()
+        ' "very~good" is on in one row only, so "good" subsumes it in every fold.
+        Dim sArff As String = "@relation s" & vbLf & "@attribute good numeric" & vbLf & "@attribute very~good numeric" & vbLf & "@attribute class numeric" & vbLf & "@data" & vbLf & "1,1,2" & vbLf
+        For i As Integer = 1 To 3
+            sArff &= "1,0,2" & vbLf & "0,0,-2" & vbLf
+        Next
+        sArff = TempFile(sArff & "0,0,-2" & vbLf, "s.arff")
+        Dim sBase As String = Path.GetDirectoryName(sArff) & "\_ 4fold0 0.020 1_"
+        Dim swBatch As New StreamWriter(sArff & ".bat")
+        WithDialogsClosed(Sub() MakeCrossValidationForSubsumed(sArff, 0.02, FEATURE_SELECTION_INFORMATION_GAIN, 0, 4, False, sBase, swBatch, NewForm()))
+        swBatch.Close()
+        For iFold As Integer = 1 To 4
+            Assert.Equal({"good", "class"}, Attributes(sBase & "train" & iFold & ".arff"))
         Next
     End Sub
 
