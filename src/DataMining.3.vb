@@ -26,9 +26,10 @@ Partial Module DataMining
                 sDataLine = srArff.ReadLine
             End While
         Catch ex As Exception
-            ' After this message the sub returns normally, and iDataCount holds the rows counted
-            ' so far.
+            ' As with a row of the wrong length, a row that cannot be read ends the program, so no
+            ' caller goes on with partly filled arrays.
             MsgBox("Error reading data at row " & CStr(iDataCount) & " and col " & CStr(iCol) & vbCrLf & ex.Message, , "LoadArffData")
+            End
         End Try
     End Sub
 

@@ -111,7 +111,9 @@ Partial Public Class frmSentiStrengthMain
         Dim iMin As Integer = iMinFeatures
 
         ' For example 100 to 1000 step 100 gives 10 feature counts; with 30 sets that is 300
-        ' calls, or 900 when alpha is 0 and all three alphas are made.
+        ' calls, or 900 when alpha is 0 and all three alphas are made. A step of 0 makes the
+        ' minimum feature count only.
+        If iStep = 0 Then iMaxFeatures = iMin : iStep = 1
         For iNow = iMin To iMaxFeatures Step iStep
             For iFile = 1 To iNumberOfFiles
                 Me.Text = iNow & "/" & iMaxFeatures & " features, " & iFile & "/" & iNumberOfFiles & " files"
