@@ -129,11 +129,15 @@ Module EmotionDetectionTagged
         sReport = sReport & "EmotionLookupTable=" & sgSentimentLookupTable & " or " & sgSentimentLookupTable2 & vbCrLf
         If igEmotionSentenceCombineMethod = EmotionSentenceCombineAverage Then
             sReport = sReport & "EmotionSentenceCombineMethod =EmotionSentenceCombineAverage" & vbCrLf
+        ElseIf igEmotionSentenceCombineMethod = EmotionSentenceCombineTotal Then
+            sReport = sReport & "EmotionSentenceCombineMethod =EmotionSentenceCombineTotal" & vbCrLf
         Else
             sReport = sReport & "EmotionSentenceCombineMethod =EmotionSentenceCombineMax" & vbCrLf
         End If
         If igEmotionParagraphCombineMethod = EmotionParagraphCombineAverage Then
             sReport = sReport & "EmotionParagraphCombineMethod =EmotionParagraphCombineAverage" & vbCrLf
+        ElseIf igEmotionParagraphCombineMethod = EmotionParagraphCombineTotal Then
+            sReport = sReport & "EmotionParagraphCombineMethod =EmotionParagraphCombineTotal" & vbCrLf
         Else
             sReport = sReport & "EmotionParagraphCombineMethod =EmotionParagraphCombineMax" & vbCrLf
         End If
@@ -272,7 +276,7 @@ Module EmotionDetectionTagged
 
         ' If this name is not found, the secondary list keeps its previous contents and the loaded
         ' flag stays unset.
-        If Not System.IO.File.Exists(sgEmotionLookupTableSecondary) Then Exit Sub
+        If Not System.IO.File.Exists(sEmotionDataFile) Then Exit Sub
 
         'Check for a UTF8 file, and if UTF8 detected, load as UTF8. Sort by length and save for efficiency when using wildcards.
         ReadFileSortFileSaveFile(sEmotionDataFile, sEmotionDataFile, bgOpenFilesInUTF8)

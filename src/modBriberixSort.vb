@@ -599,6 +599,7 @@ Module modBriberixSort
         Do While Not sLine Is Nothing
             If sLine <> "" Then
                 iLine += 1
+                If iLine > UBound(sLines) Then ReDim Preserve sLines(iLine * 2)
                 ' Lines are stored from index 1 so the sort and write loops can run over 1..iLine.
                 sLines(iLine) = sLine
             End If

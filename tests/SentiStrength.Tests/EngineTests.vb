@@ -59,6 +59,20 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Sub SecondaryTable_LoadsFromTheDataFolderAndLongTablesAreSorted()
+        ' 100001 entries, last first, in the data folder only (not in the current folder).
+        Dim sFile As String = TempFile(String.Join(vbLf, Enumerable.Range(100000, 100001).Reverse().Select(Function(i) "w" & i & vbTab & "2")), "EmotionLookupTableSecondary.txt")
+        sgSentiStrengthFolder = Path.GetDirectoryName(sFile) & "/"
+        Try
+            InitialiseSecondaryEmotionDictionary(True)
+        Finally
+            sgSentiStrengthFolder = sDataFolder
+        End Try
+        Assert.Equal(100001, igEmotionWordSecondaryCount)
+        Assert.Equal("w100000", sgEmotionWordSecondary(1))
+    End Sub
+
+    <Fact>
     Sub Scoring_FollowsTheRules()
         Assert.Equal({3, -1}, Score("I love you so much :)"))
         Assert.True(Score("I hate this, it is terrible!!")(1) < -1)
