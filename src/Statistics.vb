@@ -206,7 +206,7 @@ Module Statistics
 
         If iLastCol2 >= iFirstCol2 Then
             For iCol = iFirstCol2 To iLastCol2
-                If bUseDataCol(iCol - iLastCol1) Then
+                If bUseDataCol(iCol + iLastCol1) Then
                     fCovarRow1Row2 += (iArr2(iRow1, iCol) - fMeanRow1) * (iArr2(iRow2, iCol) - fMeanRow2)
                     fVarRow1 += (iArr2(iRow1, iCol) - fMeanRow1) ^ 2
                     fVarRow2 += (iArr2(iRow2, iCol) - fMeanRow2) ^ 2
@@ -216,7 +216,7 @@ Module Statistics
 
         If iLastCol3 >= iFirstCol3 Then
             For iCol = iFirstCol3 To iLastCol3
-                If bUseDataCol(iCol - iLastCol2 - iLastCol1) Then
+                If bUseDataCol(iCol + iLastCol1 + iLastCol2) Then
                     fCovarRow1Row2 += (iArr3(iRow1, iCol) - fMeanRow1) * (iArr3(iRow2, iCol) - fMeanRow2)
                     fVarRow1 += (iArr3(iRow1, iCol) - fMeanRow1) ^ 2
                     fVarRow2 += (iArr3(iRow2, iCol) - fMeanRow2) ^ 2
@@ -226,7 +226,7 @@ Module Statistics
 
         If iLastCol4 >= iFirstCol4 Then
             For iCol = iFirstCol4 To iLastCol4
-                If bUseDataCol(iCol - iLastCol3 - iLastCol2 - iLastCol1) Then
+                If bUseDataCol(iCol + iLastCol1 + iLastCol2 + iLastCol3) Then
                     fCovarRow1Row2 += (iArr4(iRow1, iCol) - fMeanRow1) * (iArr4(iRow2, iCol) - fMeanRow2)
                     fVarRow1 += (iArr4(iRow1, iCol) - fMeanRow1) ^ 2
                     fVarRow2 += (iArr4(iRow2, iCol) - fMeanRow2) ^ 2

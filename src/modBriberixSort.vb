@@ -748,7 +748,7 @@ Module modBriberixSort
         Next
 
         If bEqualSeriesOn Then
-            fRankSum = fRankSum / (r - iEqualSeriesStartCounter + 1)
+            fRankSum = (fRankSum + fRanks(iSortedIndexArray(r))) / (r - iEqualSeriesStartCounter + 1)
             For iEndLoop = iEqualSeriesStartCounter To r
                 fRanks(iSortedIndexArray(iEndLoop)) = fRankSum
             Next

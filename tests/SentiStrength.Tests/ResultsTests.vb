@@ -94,6 +94,25 @@ Public Class ResultsTests
     End Sub
 
     <Fact>
+    Sub PearsonCorrelationOverFourArrays_UsesEachArraysOwnFlags()
+        ' Row 1 is x and row 2 is 2x + 1, except in the unflagged columns 3, 6 and 8 (counted over
+        ' all four arrays), where row 2 is 0. Only flagged columns count, so r is 1.
+        Dim a1(,) As Integer = {{0, 0, 0}, {0, 1, 2}, {0, 3, 5}}
+        Dim a2(,) As Integer = {{0, 0, 0}, {0, 3, 4}, {0, 0, 9}}
+        Dim a3(,) As Integer = {{0, 0, 0}, {0, 5, 6}, {0, 11, 0}}
+        Dim a4(,) As Integer = {{0, 0, 0}, {0, 7, 8}, {0, 15, 0}}
+        Dim bUse() As Boolean = {False, True, True, False, True, True, False, True, False}
+        Assert.Equal(1.0, f_PearsonCorrelationBetweenArrayRows_Multi(a1, a2, a3, a4, 1, 2, 1, 2, 1, 2, 1, 2, 1, 2, bUse), 10)
+    End Sub
+
+    <Fact>
+    Sub AssignRanksToListOfNumbers_TiedLowestValuesShareTheirMeanRank()
+        Dim fRanks() As Single = Nothing
+        AssignRanksToListOfNumbers({0, 9, 2, 5, 2}, fRanks, 1, 4)
+        Assert.Equal(New Single() {0, 1, 3.5, 2, 3.5}, fRanks)
+    End Sub
+
+    <Fact>
     Sub FindMidPointOfList_FirstBestCut()
         Dim iList() As Integer = {0, 1, 1, 2, 1, 2, 2}
         Assert.Equal(2, i_FindMidPointOfList(1, iList, 1, 6))
