@@ -24,8 +24,9 @@ Module modBriberixTrie
 
         'position 0 is never used
 
-        'if the trie is empty then add the word and exit in position 1
+        'if the trie is empty then add the word (unless told not to) and exit in position 1
         If iLastElement = 0 Then
+            If bAddNew = False Then Return -1
             'Add the first word to the trie and exit
             iLastElement = 1
             ' No bounds check is made anywhere, so the caller must size every array to at least
@@ -250,8 +251,9 @@ Module modBriberixTrie
 
         'position 0 is never used
 
-        'if the trie is empty then add the word and exit in position 1
+        'if the trie is empty then add the word (unless told not to) and exit in position 1
         If iLastElement = 0 Then
+            If bAddNew = False Then Return -1
             'Add the first word to the trie and exit
             iLastElement = 1
             iArray(iLastElement) = iNumber

@@ -25,6 +25,19 @@ Public Class TextConversionTests
     End Sub
 
     <Fact>
+    Sub TrieLookupWithoutAdding_FindsNothingInAnEmptyTrie()
+        ' An empty File 1 ignores no line of File 2.
+        Dim sCopy As String = TempFile("a" & vbLf & "b" & vbLf & "a" & vbLf)
+        Using frm As frmSentiStrengthMain = NewForm()
+            WithDialogsClosed(Sub() frm.MakeCopyOfFile2IgnoringFile1(TempFile(""), sCopy, sCopy & ".out"))
+        End Using
+        Assert.Equal(New String() {"a", "b", "a"}, File.ReadAllLines(sCopy & ".out"))
+        Dim iNumbers(2), iLess(2), iMore(2), iCount As Integer
+        Assert.Equal(-1, i_GetTriePositionForInteger(7, iNumbers, iLess, iMore, iCount, False))
+        Assert.Equal(0, iCount)
+    End Sub
+
+    <Fact>
     Sub CountNumbersInEachCategory_CountsFirstColumnValues()
         Dim sFile As String = TempFile("1" & vbTab & "x" & vbLf & "2" & vbTab & "y" & vbLf & "1" & vbTab & "z" & vbLf & "none" & vbLf)
         Using frm As frmSentiStrengthMain = NewForm()
