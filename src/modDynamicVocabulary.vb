@@ -122,10 +122,11 @@ Module modDynamicVocabulary
     End Sub
 
     ''' <summary>
-    ''' Uses the same trie call as LoadStopWords and treats any position above 0 as a stop word.
+    ''' Looks the word up in the stop-word trie without adding it, and treats any position above 0
+    ''' as a stop word.
     ''' </summary>
     Public Function b_IsStopWord(ByVal sWord As String) As Boolean
-        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True) > 0 Then Return True Else Return False
+        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, False) > 0 Then Return True Else Return False
     End Function
 
     Public Sub InitialiseVocabulary(ByRef sBaseFileNameAndPath As String, Optional ByRef iExpectedVocabularySize As Integer = 0, Optional ByRef iIgnoreExistingVocabulary As Integer = 0, Optional ByRef iIgnoreIfVocabularyAlreadyLoaded As Integer = 0, Optional ByVal bUseFilesToSaveAndOrLoadVocab As Boolean = True)
@@ -239,8 +240,8 @@ LogError:
             MsgBox("Error! Vocabulary save file name not set!")
             Exit Sub
         End If
-        ' Existing .left.dat and .right.dat files are renamed to .bak before the rewrite, so the
-        ' previous pointer files remain after a failed save.
+        ' Existing .txt, .left.dat and .right.dat files are renamed to .bak before the rewrite, so
+        ' the previous files remain after a failed save.
         If IO.File.Exists(sgVocabSaveFileName & ".bak") Then
             Kill(sgVocabSaveFileName & ".bak")
         End If
@@ -250,8 +251,8 @@ LogError:
         If IO.File.Exists(sgVocabSaveFileName & ".right.dat.bak") Then
             Kill(sgVocabSaveFileName & ".right.dat.bak")
         End If
-        If IO.File.Exists(sgVocabSaveFileName) Then
-            Rename(sgVocabSaveFileName, sgVocabSaveFileName & ".bak")
+        If IO.File.Exists(sgVocabSaveFileName & ".txt") Then
+            Rename(sgVocabSaveFileName & ".txt", sgVocabSaveFileName & ".bak")
         End If
         If IO.File.Exists(sgVocabSaveFileName & ".left.dat") Then
             Rename(sgVocabSaveFileName & ".left.dat", sgVocabSaveFileName & ".left.dat.bak")
@@ -259,7 +260,7 @@ LogError:
         If IO.File.Exists(sgVocabSaveFileName & ".right.dat") Then
             Rename(sgVocabSaveFileName & ".right.dat", sgVocabSaveFileName & ".right.dat.bak")
         End If
-        ' The .txt file is overwritten. Its line order must match the .left.dat and .right.dat
+        ' The .txt file is written anew. Its line order must match the .left.dat and .right.dat
         ' records written in the same loop.
         Dim SWrite As New IO.StreamWriter(sgVocabSaveFileName & ".txt", False)
         iFile = FreeFile()
@@ -274,18 +275,21 @@ LogError:
         FileClose(iFile, iFile2)
         SWrite.Close()
         Exit Sub
-' Resume Next shows each error and then carries on with the following statement, so a save can
-' finish partly written.
+' The first error is shown and the save stops, closing the files it opened.
 LogError:
         MsgBox("Error with vocabulary!" & vbCrLf & Err.Description)
-        Resume Next
+        If iFile > 0 Then FileClose(iFile)
+        If iFile2 > 0 Then FileClose(iFile2)
+        If Not SWrite Is Nothing Then SWrite.Close()
     End Sub
 
     Public Sub CopyLastSavedVocabularyToNewLocation(ByRef sNewFileNameAndPath As String)
         On Error GoTo LogError
-        ' Only the single file named sgVocabSaveFileName is copied. Errors are shown and not
-        ' raised.
-        FileCopy(sgVocabSaveFileName, sNewFileNameAndPath)
+        ' The .txt, .left.dat and .right.dat files are copied to the new base name. Errors are
+        ' shown and not raised.
+        FileCopy(sgVocabSaveFileName & ".txt", sNewFileNameAndPath & ".txt")
+        FileCopy(sgVocabSaveFileName & ".left.dat", sNewFileNameAndPath & ".left.dat")
+        FileCopy(sgVocabSaveFileName & ".right.dat", sNewFileNameAndPath & ".right.dat")
         Exit Sub
 LogError:
         MsgBox("System error trying to copy vocabulary to " & sNewFileNameAndPath & "." & vbCrLf & Err.Description)

@@ -28,6 +28,28 @@ Public Class ExportTests
     End Function
 
     <Fact>
+    Sub Vocabulary_SaveKeepsBackupsStopsAtAnErrorAndCopiesEachFile()
+        Dim sBase As String = Path.Combine(Path.GetDirectoryName(TempFile("")), "vocab")
+        InitialiseVocabulary(sBase)
+        Assert.True(b_IsStopWord("the"))
+        Assert.False(b_IsStopWord("good"))
+        AddPlainTextWordListToVocabulary("good bad", 1)
+        SaveVocabulary()
+        AddPlainTextWordListToVocabulary("ugly", 1)
+        SaveVocabulary()
+        Assert.Equal(New String() {"good" & vbTab & "1", "bad" & vbTab & "1"}, File.ReadAllLines(sBase & ".bak"))
+        WithDialogsClosed(Sub() CopyLastSavedVocabularyToNewLocation(sBase & "2"))
+        Assert.Equal(File.ReadAllLines(sBase & ".txt"), File.ReadAllLines(sBase & "2.txt"))
+        Assert.Equal(File.ReadAllBytes(sBase & ".right.dat"), File.ReadAllBytes(sBase & "2.right.dat"))
+        ' A .txt that cannot be written (a folder has its name) stops the save before the pointer files.
+        Directory.CreateDirectory(sBase & "3.txt")
+        InitialiseVocabulary(sBase & "3")
+        AddPlainTextWordListToVocabulary("good", 1)
+        WithDialogsClosed(AddressOf SaveVocabulary)
+        Assert.False(File.Exists(sBase & "3.left.dat"))
+    End Sub
+
+    <Fact>
     Sub ExportTerms_GivesDenseRowsReadBackByInformationGainAndSVMlight()
         Dim sArff As String = Export("Rating" & vbTab & "Text" & vbLf & "3" & vbTab & "I love it" & vbLf & "-2" & vbTab & "I hate it" & vbLf, 1, 1, CLASSIFY_SCALE)
         Assert.Equal({"i", "love", "it", "hate", "Words", "sentiment_class"}, Attributes(sArff))
