@@ -1,6 +1,6 @@
 ' Jobs of the Test and File menus in frmSentiStrengthMain.5: stemming, averages, counts,
 ' one file per line, subsumed cross-validation, summaries and the listener.
-Public Class Form5Tests
+Public Class ListenerAndTextToolsTests
 
     Sub New()
         sgSentiStrengthFolder = sDataFolder

@@ -1,4 +1,0 @@
-Partial Public Class frmSentiStrengthMain
-    Inherits System.Windows.Forms.Form
-
-End Class
