@@ -371,14 +371,13 @@ Partial Module DataMining
 
         'Save the X2
         Dim sSavedX2Att(), sSavedX1Att() As String
-        Dim sSavedTitle As String
 
         'Progress tracking
-        Dim sSavedTitile, sLastCaption As String
+        Dim sSavedTitle, sLastCaption As String
         ' Every fold caption is built from the caller's caption, which already holds the job
         ' counter.
-        sSavedTitile = frmForm.Text
-        sLastCaption = sSavedTitile
+        sSavedTitle = frmForm.Text
+        sLastCaption = sSavedTitle
 
         'permute the rows in the dataset
         ReDim iRowSeq(iDataCountAll), iRowSelect(iDataCountAll), bSelected(iDataCountAll)
@@ -401,7 +400,7 @@ Partial Module DataMining
             sInFileOnly = s_GetFileNameOfFile(sTrainX1File)
 
             'Now show progress in status bar
-            frmForm.Text = sSavedTitile & " fold " & CStr(iFold)
+            frmForm.Text = sSavedTitle & " fold " & CStr(iFold)
             System.Windows.Forms.Application.DoEvents()
 
             sEvalX1File = sArffFileBaseOut & "eval" & CStr(iFold) & ".arff"
@@ -429,7 +428,7 @@ Partial Module DataMining
             SelectAttributesToKeep_Multi(sAttributes, iData1, iData2, iData3, iData4, bSelectedForX1, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll, iAttributesCount, iFeaturesToSelect, iFeatureSelectionMethod, bSelectedAttributes, frmForm)
 
             'save the files
-            frmForm.Text = sSavedTitile & " fold " & CStr(iFold) & " Saving files.."
+            frmForm.Text = sSavedTitle & " fold " & CStr(iFold) & " Saving files.."
             System.Windows.Forms.Application.DoEvents()
             ' Both saves use the same bSelectedAttributes, so the train and eval files have
             ' identical columns.
@@ -472,12 +471,11 @@ Partial Module DataMining
 
         'Save the X2
         Dim sSavedX2Att(), sSavedX1Att() As String
-        Dim sSavedTitle As String
 
         'Progress tracking
-        Dim sSavedTitile, sLastCaption As String
-        sSavedTitile = frmForm.Text
-        sLastCaption = sSavedTitile
+        Dim sSavedTitle, sLastCaption As String
+        sSavedTitle = frmForm.Text
+        sLastCaption = sSavedTitle
 
         'permute the rows in the dataset
         ReDim iRowSeq(iDataCount), iRowSelect(iDataCount), bSelected(iDataCount)
@@ -503,7 +501,7 @@ Partial Module DataMining
                 sInFileOnly = s_GetFileNameOfFile(sTrainX1File)
 
                 'Now show progress in status bar
-                frmForm.Text = sSavedTitile & " fold " & CStr(iFold)
+                frmForm.Text = sSavedTitle & " fold " & CStr(iFold)
                 System.Windows.Forms.Application.DoEvents()
 
                 sEvalX1File = sArffFileBaseOut & "eval" & CStr(iFold) & ".arff"
@@ -556,7 +554,7 @@ Partial Module DataMining
                 SelectAttributesToKeep(sAttributes, iData, bSelectedForX1, iDataCount, iAttributesCount, iFeaturesToSelect, iFeatureSelectionMethod, bSelectedAttributes, frmForm)
 
                 'save the files
-                frmForm.Text = sSavedTitile & " fold " & CStr(iFold) & " Saving files.."
+                frmForm.Text = sSavedTitle & " fold " & CStr(iFold) & " Saving files.."
                 System.Windows.Forms.Application.DoEvents()
                 Call SaveARFFSelectedRowsAndAttributes("", sAttributes, bSelectedAttributes, iAttributesCount, iData, bSelectedForX1, iDataCount, sTrainX1File)
                 Call SaveARFFSelectedRowsAndAttributes("", sAttributes, bSelectedAttributes, iAttributesCount, iData, bSelectedForX2, iDataCount, sEvalX1File)
