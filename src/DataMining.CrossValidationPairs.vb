@@ -188,7 +188,7 @@ Partial Module DataMining
     ''' repeat. Each repeat calls PermuteList again through
     ''' MakeCrossValidationFilePairsFromLoadedARFF.
     ''' </summary>
-    Public Sub MakeCrossValidationFilePairsMultiplePreloadArff(ByRef sARffFileIn As String, ByVal iTotalFolds As Integer, ByVal iTextsToSelectEachTime As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
+    Public Sub MakeCrossValidationFilePairsMultiplePreloadArff(ByRef sArffFileIn As String, ByVal iTotalFolds As Integer, ByVal iTextsToSelectEachTime As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iAttributesCount, iData1(,), iData2(,), iData3(,), iData4(,), iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll As Integer
         Dim sAttributes() As String
         Dim iAttributesLessPtr(), iAttributesMorePtr() As Integer
@@ -198,13 +198,13 @@ Partial Module DataMining
         Dim iTotalJobsToDo As Integer
         Dim iTotalJobsCompleted As Integer
 
-        frmForm.Text = "Loading " & sARffFileIn
+        frmForm.Text = "Loading " & sArffFileIn
         System.Windows.Forms.Application.DoEvents()
 
-        frmForm.sbpFile.Text = sARffFileIn
+        frmForm.sbpFile.Text = sArffFileIn
         frmForm.sbpTask.Text = VB.Format(VB.Now, "General Date")
 
-        LoadARFF(sARffFileIn, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1)
+        LoadARFF(sArffFileIn, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iDataCount1)
 
         If iStepFeatures > 0 Then
             ' Example: min 100, max 500, step 100, 3 sets gives (1 + 4) * 3 = 15 jobs. The Double
@@ -250,7 +250,7 @@ Partial Module DataMining
     ''' Same as MakeCrossValidationFilePairsMultiplePreloadArff, but the data is loaded into four
     ''' arrays by LoadARFF_Multi.
     ''' </summary>
-    Public Sub MakeCrossValidationFilePairsMultiplePreloadArff_HugeArff(ByRef sARffFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
+    Public Sub MakeCrossValidationFilePairsMultiplePreloadArff_HugeArff(ByRef sArffFileIn As String, ByVal iTotalFolds As Integer, ByVal iMinFeatures As Integer, ByVal iMaxFeatures As Integer, ByVal iStepFeatures As Integer, ByVal iFeatureSelectionMethod As Integer, ByVal iTotalSetsOfFiles As Integer, ByRef sFolderAndFileBaseOut As String, ByRef swBatchCommandsAll As IO.StreamWriter, ByRef swBatchCommandsSmoBayes As IO.StreamWriter, ByVal bSVMLightFormat As Boolean, ByRef frmForm As frmSentiStrengthMain)
         Dim iAttributesCount, iData1(,), iData2(,), iData3(,), iData4(,), iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll As Integer
         Dim sAttributes() As String
         Dim iAttributesLessPtr(), iAttributesMorePtr() As Integer
@@ -265,13 +265,13 @@ Partial Module DataMining
         Dim X1TrainHeader, X2TrainHeader, X1TestHeader, X2TestHeader As String
         Dim X1Att(), X2Att() As String
 
-        frmForm.Text = "Loading " & sARffFileIn
+        frmForm.Text = "Loading " & sArffFileIn
         System.Windows.Forms.Application.DoEvents()
 
-        frmForm.sbpFile.Text = sARffFileIn
+        frmForm.sbpFile.Text = sArffFileIn
         frmForm.sbpTask.Text = VB.Format(VB.Now, "General Date")
 
-        LoadARFF_Multi(sARffFileIn, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll)
+        LoadARFF_Multi(sArffFileIn, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iData1, iData2, iData3, iData4, iDataCount1, iDataCount2, iDataCount3, iDataCount4, iDataCountAll)
 
         If iStepFeatures > 0 Then
             iTotalJobsToDo = (1 + ((iMaxFeatures - iMinFeatures) / iStepFeatures)) * iTotalSetsOfFiles
@@ -360,7 +360,7 @@ Partial Module DataMining
         Dim iInFolds, iOutFolds As Integer
 
         Dim sTrainX1File As String
-        Dim sTrainNoCLassTrainX1File As String
+        Dim sTrainNoClassX1File As String
         Dim sEvalX1File As String
         Dim sEvalNoClassX1File As String
 
@@ -460,7 +460,7 @@ Partial Module DataMining
         Dim iInFolds, iOutFolds As Integer
 
         Dim sTrainX1File As String
-        Dim sTrainNoCLassTrainX1File As String
+        Dim sTrainNoClassX1File As String
         Dim sEvalX1File As String
         Dim sEvalNoClassX1File As String
 
