@@ -78,7 +78,7 @@ Partial Module DataMining
                     Else
                         ' Any answer but Yes stops here. Both streams are closed and the lines already
                         ' written stay in the output batch.
-                        If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", CType(MsgBoxStyle.YesNoCancel, MsgBoxStyle), Nothing) <> MsgBoxResult.Yes Then
+                        If MsgBox("Can't find training and evaluation files in line" & vbCrLf & sLine & vbCrLf & "Continue?", MsgBoxStyle.YesNoCancel) <> MsgBoxResult.Yes Then
                             srIn.Close()
                             swOut.Close()
                             Exit Sub
