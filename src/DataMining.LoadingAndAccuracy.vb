@@ -11,7 +11,7 @@ Partial Module DataMining
             While Not sDataLine Is Nothing
                 If sDataLine <> "" Then
                     iDataCount += 1
-                    sDataCols = sDataLine.Split(CStr(",").ToCharArray)
+                    sDataCols = sDataLine.Split(",".ToCharArray)
                     If UBound(sDataCols) <> iAttributeCount - 1 Then
                         ' A row with the wrong number of columns ends the whole program.
                         MsgBox("Error reading data at row " & CStr(iDataCount) & " because " & CStr(UBound(sDataCols) + 1) & " cols in data when expecting " & CStr(iAttributeCount), , "LoadArffData")
@@ -46,12 +46,12 @@ Partial Module DataMining
             While Not sDataLine Is Nothing
                 If sDataLine <> "" Then
                     iDataCount += 1
-                    sDataCols = sDataLine.Split(CStr(" ").ToCharArray)
+                    sDataCols = sDataLine.Split(" ".ToCharArray)
                     ' The first pass only finds the row count and the highest attribute index, so
                     ' that the array can be sized before any values are stored. Field 0 is the
                     ' label, and tokens with no colon or a leading colon are skipped.
                     For iCol = 1 To UBound(sDataCols)
-                        iColon = sDataCols(iCol).IndexOf(CStr(":"))
+                        iColon = sDataCols(iCol).IndexOf(":")
                         If iColon > 0 Then
                             If Val(sDataCols(iCol).Substring(0, iColon)) > iAttributeCount Then
                                 iAttributeCount = CInt(Val(sDataCols(iCol).Substring(0, iColon)))
@@ -79,9 +79,9 @@ Partial Module DataMining
             While Not sDataLine Is Nothing
                 If sDataLine <> "" Then
                     iDataCount += 1
-                    sDataCols = sDataLine.Split(CStr(" ").ToCharArray)
+                    sDataCols = sDataLine.Split(" ".ToCharArray)
                     For iCol = 1 To UBound(sDataCols)
-                        iColon = sDataCols(iCol).IndexOf(CStr(":"))
+                        iColon = sDataCols(iCol).IndexOf(":")
                         If iColon > 0 Then
                             iValueIndex = CInt(Val(sDataCols(iCol).Substring(0, iColon)))
                             iValue = CInt(Val(sDataCols(iCol).Substring(iColon + 1)))
@@ -113,7 +113,7 @@ Partial Module DataMining
         While Not sDataLine1 Is Nothing And Not sDataLine2 Is Nothing
             If sDataLine2 <> "" Then
                 swMerged.Write(sDataLine1)
-                sCols2 = sDataLine2.Split(CStr(",").ToCharArray)
+                sCols2 = sDataLine2.Split(",".ToCharArray)
                 For iAttribute As Integer = 1 To iAttributes2Count
                     If Not bDuplicate2(iAttribute) Then
                         swMerged.Write("," & sCols2(iAttribute - 1))
@@ -474,7 +474,7 @@ Partial Module DataMining
             End While
             iClasses -= 1
         Else
-            sParts = sReadLine.Split(CStr(vbTab).ToCharArray)
+            sParts = sReadLine.Split(vbTab.ToCharArray)
             ' In tab-separated form the last field is the "<-- classified as" label, so the class
             ' count is one less than the field count.
             iClasses = UBound(sParts)
@@ -487,7 +487,7 @@ Partial Module DataMining
             sReadLine = sr.ReadLine()
             If sReadLine Is Nothing Then Exit While
             iRow += 1
-            sParts = sReadLine.Split(CStr(vbTab).ToCharArray)
+            sParts = sReadLine.Split(vbTab.ToCharArray)
             For iColumn As Integer = 1 To iClasses
                 If iNames(1) > 0 Then
                     ' Each column k is read as the width-sized slice starting at iNames(k - 1).
