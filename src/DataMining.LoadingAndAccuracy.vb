@@ -337,16 +337,16 @@ Partial Module DataMining
     End Sub
 
     Public Sub PrintClassPrecisionRecallFmeasure(ByRef iConfusion(,) As Integer, ByRef iClasses As Integer, ByRef sOutputfile As String, Optional ByVal bAppend As Boolean = True)
-        Dim iPredicted(iClasses) As Integer
-        Dim iCorrect(iClasses) As Integer
+        Dim iActualTotal(iClasses) As Integer
+        Dim iGuessedTotal(iClasses) As Integer
         For iActual As Integer = 1 To iClasses
             For iGuessed As Integer = 1 To iClasses
                 ' Row sums count instances of each actual class and are used as the recall
                 ' denominator. Column sums count each guessed class and are used as precision. For
                 ' row 2 = 1,8,1 and column 2 = 3,8,1, recall is 8/10 = 0.8, precision is 8/12 =
                 ' 0.6667 and F is 0.7273.
-                iPredicted(iActual) += iConfusion(iActual, iGuessed)
-                iCorrect(iActual) += iConfusion(iGuessed, iActual)
+                iActualTotal(iActual) += iConfusion(iActual, iGuessed)
+                iGuessedTotal(iActual) += iConfusion(iGuessed, iActual)
             Next
         Next
         Dim swOut As New StreamWriter(sOutputfile, bAppend)
@@ -355,13 +355,13 @@ Partial Module DataMining
         Dim dRecall As Double
         Dim dFmeasure As Double
         For iPC As Integer = 1 To iClasses
-            If iCorrect(iPC) > 0 Then
-                dPrecision = iConfusion(iPC, iPC) / iCorrect(iPC)
+            If iGuessedTotal(iPC) > 0 Then
+                dPrecision = iConfusion(iPC, iPC) / iGuessedTotal(iPC)
             Else
                 dPrecision = 0
             End If
-            If iPredicted(iPC) > 0 Then
-                dRecall = iConfusion(iPC, iPC) / iPredicted(iPC)
+            If iActualTotal(iPC) > 0 Then
+                dRecall = iConfusion(iPC, iPC) / iActualTotal(iPC)
             Else
                 dRecall = 0
             End If
