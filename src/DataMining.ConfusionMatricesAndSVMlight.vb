@@ -333,7 +333,7 @@ Partial Module DataMining
 
         Dim iCorrectLabelsFromTrainFile(50000), iPredictedLabelsFromModelFile(50000) As Integer
         Dim iCorrectFromTrain, iFoldsRead, iPredictedFromModelFromEval As Integer
-        Dim fAlpha, fCorrel As Double
+        Dim fMPE, fCorrel As Double
         Dim iCorrectN, iWithin1N As Integer
         Dim sTrainLabelFile As String
         Dim sResourceList() As String = System.IO.Directory.GetFiles(sFolderToProcess, "*_prediction")
@@ -355,13 +355,13 @@ Partial Module DataMining
 
 
                 fCorrel = f_Correlation(iCorrectLabelsFromTrainFile, iPredictedLabelsFromModelFile, iPredictedFromModelFromEval)
-                fAlpha = f_AbsoluteMeanPercentageError(iCorrectLabelsFromTrainFile, iPredictedLabelsFromModelFile, iPredictedFromModelFromEval)
+                fMPE = f_AbsoluteMeanPercentageError(iCorrectLabelsFromTrainFile, iPredictedLabelsFromModelFile, iPredictedFromModelFromEval)
                 iCorrectN = i_Correct(iCorrectLabelsFromTrainFile, iPredictedLabelsFromModelFile, iPredictedFromModelFromEval)
                 iWithin1N = i_Within1(iCorrectLabelsFromTrainFile, iPredictedLabelsFromModelFile, iPredictedFromModelFromEval)
 
                 ' The name written is the tenth file's; AverageCrossValidationPairsResultsSVMLight
                 ' later parses it for grouping.
-                sw.WriteLine(sResource & vbTab & iCorrectN & vbTab & Format(iCorrectN / iPredictedFromModelFromEval, "0.000%") & vbTab & iWithin1N & vbTab & Format(iWithin1N / iPredictedFromModelFromEval, "0.000%") & vbTab & Format(fCorrel, "0.0000") & vbTab & Format(fAlpha, "0.0000") & vbTab & iPredictedFromModelFromEval)
+                sw.WriteLine(sResource & vbTab & iCorrectN & vbTab & Format(iCorrectN / iPredictedFromModelFromEval, "0.000%") & vbTab & iWithin1N & vbTab & Format(iWithin1N / iPredictedFromModelFromEval, "0.000%") & vbTab & Format(fCorrel, "0.0000") & vbTab & Format(fMPE, "0.0000") & vbTab & iPredictedFromModelFromEval)
 
                 iFoldsRead = 0
                 iCorrectFromTrain = 0
@@ -396,7 +396,7 @@ Partial Module DataMining
         sOut.WriteLine(sLine & vbTab & "Features" & vbTab & "Alpha" & vbTab & "Files")
         sLine = sIn.ReadLine
         Dim fields() As String
-        Dim fAlpha, fAlphaPrevious, fAlphaSum, fCorrelSum As Double
+        Dim fAlpha, fAlphaPrevious, fMPESum, fCorrelSum As Double
         Dim iCorrectSum, iWithin1Sum, iFeatures, iFeaturesPrevious, iCount, iTotal As Integer
         Do While sLine IsNot Nothing
             If sLine <> "" Then
@@ -405,12 +405,12 @@ Partial Module DataMining
                 ExtractInfoFromFilename(fields(0), iFeatures, fAlpha)
                 ' The iCount test stops an empty group being written before the first data line.
                 If (iFeatures <> iFeaturesPrevious OrElse fAlpha <> fAlphaPrevious) AndAlso iCount > 0 Then
-                    sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fAlphaSum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000") & vbTab & iCount)
+                    sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fMPESum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000") & vbTab & iCount)
                     iCorrectSum = 0
                     iWithin1Sum = 0
                     iCount = 0
                     fCorrelSum = 0
-                    fAlphaSum = 0
+                    fMPESum = 0
                     iTotal = 0
                 End If
 
@@ -422,7 +422,7 @@ Partial Module DataMining
                     iCorrectSum = iCorrectSum + Val(fields(1))
                     iWithin1Sum = iWithin1Sum + Val(fields(3))
                     fCorrelSum = fCorrelSum + Val(fields(5))
-                    fAlphaSum = fAlphaSum + Val(fields(6))
+                    fMPESum = fMPESum + Val(fields(6))
                     iTotal = iTotal + Val(fields(7))
                     iCount = iCount + 1
                 Catch ex As Exception
@@ -434,7 +434,7 @@ Partial Module DataMining
         Loop
 
         If iCount > 0 Then
-            sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fAlphaSum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000") & vbTab & iCount)
+            sOut.WriteLine(sAverageFileName & vbTab & Format(iCorrectSum / iCount, "0.00") & vbTab & Format(iCorrectSum / iTotal, "0.0000%") & vbTab & Format(iWithin1Sum / iCount, "0.00") & vbTab & Format(iWithin1Sum / iTotal, "0.0000%") & vbTab & Format(fCorrelSum / iCount, "0.00000") & vbTab & Format(fMPESum / iCount, "0.0000%") & vbTab & Format(iTotal / iCount, "0.00") & vbTab & iFeaturesPrevious & vbTab & Format(fAlphaPrevious, "0.000") & vbTab & iCount)
         End If
 
 
