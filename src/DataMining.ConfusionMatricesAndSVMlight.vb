@@ -461,14 +461,12 @@ Partial Module DataMining
         Dim iEnd As Integer = sFileName.IndexOf(" ", j)
         If iEnd > 1 Then
             Try
-                Dim s As String = sFileName.Substring(j, iEnd - j)
-                iFeatures = Val(s)
+                iFeatures = Val(sFileName.Substring(j, iEnd - j))
 
                 Dim i1 As Integer = iEnd + 1
 
                 Dim iEnd2 As Integer = sFileName.IndexOf(" ", iEnd + 1)
-                Dim s2 As String = sFileName.Substring(i1, iEnd2 - i1)
-                fAlpha = Val(s2)
+                fAlpha = Val(sFileName.Substring(i1, iEnd2 - i1))
                 If fAlpha >= 1 Then
                     fAlpha = 0
                 End If
@@ -485,8 +483,7 @@ Partial Module DataMining
             iEnd = sFileName.IndexOf("_", j)
 
             Try
-                Dim s As String = sFileName.Substring(j, iEnd - j)
-                iFeatures = Val(s)
+                iFeatures = Val(sFileName.Substring(j, iEnd - j))
             Catch ex As Exception
             End Try
         End If
