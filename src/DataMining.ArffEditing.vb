@@ -18,7 +18,7 @@ Partial Friend Module DataMining
         LoadArffAttributes(srArff, sAttributes, iAttributes)
 
         Dim NonZeroCounts(iAttributes + 1) As Integer
-        Dim iValue As Single
+        Dim fValue As Single
         Dim iCountKeep As Integer
 
         Dim sLine As String = srArff.ReadLine
@@ -26,10 +26,10 @@ Partial Friend Module DataMining
             If sLine <> "" Then
                 Dim sCols() As String = sLine.Split(",")
                 For c = 0 To UBound(sCols)
-                    iValue = Val(sCols(c))
+                    fValue = Val(sCols(c))
                     ' Column c (from 0) is counted as attribute c + 1 (from 1). Only values above
                     ' zero count, so negative values count as zero.
-                    If iValue > 0 Then NonZeroCounts(c + 1) += 1
+                    If fValue > 0 Then NonZeroCounts(c + 1) += 1
                 Next
             End If
             sLine = srArff.ReadLine
