@@ -63,22 +63,22 @@ Module ClassBoundaryIdentification
     End Sub
 
     Public Function i_NumberCorrectlyClassified(ByRef fProb() As Double, ByRef iCorrect() As Integer, ByVal iCorrectCount As Integer, ByVal iBoundaries() As Integer, ByVal iBoundaryCount As Integer) As Integer
-        Dim iClassification As Integer
+        Dim iSample As Integer
         Dim iCorrectClassification As Integer
-        Dim jc As Integer
+        Dim iClass As Integer
 
-        jc = 1
-        iClassification = 1
+        iClass = 1
+        iSample = 1
         Do
-            ' A sample falls in class jc while its probability is below the probability at
-            ' boundary jc. Ties go to a later class.
-            If fProb(iClassification) < fProb(iBoundaries(jc)) Then
-                If iCorrect(iClassification) = jc Then iCorrectClassification += 1
-                iClassification = iClassification + 1
+            ' A sample falls in class iClass while its probability is below the probability at
+            ' boundary iClass. Ties go to a later class.
+            If fProb(iSample) < fProb(iBoundaries(iClass)) Then
+                If iCorrect(iSample) = iClass Then iCorrectClassification += 1
+                iSample = iSample + 1
             Else
-                jc = jc + 1
+                iClass = iClass + 1
             End If
-        Loop While iClassification <= iCorrectCount And jc <= 1000
+        Loop While iSample <= iCorrectCount And iClass <= 1000
 
         Return iCorrectClassification
     End Function
