@@ -452,10 +452,10 @@ Partial Module DataMining
         Dim srIn As System.IO.StreamReader
         Dim swOut As System.IO.StreamWriter
         Dim sLine As String
-        Dim fTotalaAcc(4) As Double
+        Dim fTotalAcc(4) As Double
         Dim sData() As String
         Dim sRawData As String, iTab, iSecondTab As Integer
-        Dim sInputfileTemp, sMethodTemp, sPolarityTemp, sDataTemp As String
+        Dim sInputFileTemp, sMethodTemp, sPolarityTemp, sDataTemp As String
 
         srIn = New System.IO.StreamReader(sSummaryFile)
         swOut = New System.IO.StreamWriter(sAverageFile)
@@ -470,7 +470,7 @@ Partial Module DataMining
                 sData = sLine.Split(vbTab)
                 ' Groups only consecutive rows whose fields 5 to 8 (after the five measures) match
                 ' the group's first row. A key that reappears after a different row starts a new group.
-                If sInputfileTemp <> sData(5) OrElse sMethodTemp <> sData(6) OrElse sDataTemp <> sData(7) OrElse sPolarityTemp <> sData(8) Then
+                If sInputFileTemp <> sData(5) OrElse sMethodTemp <> sData(6) OrElse sDataTemp <> sData(7) OrElse sPolarityTemp <> sData(8) Then
                     If iEntries > 0 Then
                         iTab = sRawData.IndexOf(vbTab)
                         iSecondTab = sRawData.IndexOf(vbTab, iTab + 1)
@@ -480,26 +480,26 @@ Partial Module DataMining
                         ' Keeps the group's first row from its fifth tab onwards, tab included,
                         ' so columns 0 to 4 are replaced by the five averages.
                         sRawData = sRawData.Substring(iSecondTab)
-                        swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
+                        swOut.WriteLine(iEntries & vbTab & Format(fTotalAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(4) / iEntries, "0.0000") & sRawData)
                     End If
-                    sInputfileTemp = sData(5)
+                    sInputFileTemp = sData(5)
                     sMethodTemp = sData(6)
                     sDataTemp = sData(7)
                     sPolarityTemp = sData(8)
                     iEntries = 0
-                    fTotalaAcc(0) = 0
-                    fTotalaAcc(1) = 0
-                    fTotalaAcc(2) = 0
-                    fTotalaAcc(3) = 0
-                    fTotalaAcc(4) = 0
+                    fTotalAcc(0) = 0
+                    fTotalAcc(1) = 0
+                    fTotalAcc(2) = 0
+                    fTotalAcc(3) = 0
+                    fTotalAcc(4) = 0
                     sRawData = sLine
                 End If
                 iEntries += 1
-                fTotalaAcc(0) += Val(sData(0))
-                fTotalaAcc(1) += Val(sData(1))
-                fTotalaAcc(2) += Val(sData(2))
-                fTotalaAcc(3) += Val(sData(3))
-                fTotalaAcc(4) += Val(sData(4))
+                fTotalAcc(0) += Val(sData(0))
+                fTotalAcc(1) += Val(sData(1))
+                fTotalAcc(2) += Val(sData(2))
+                fTotalAcc(3) += Val(sData(3))
+                fTotalAcc(4) += Val(sData(4))
             End If
             sLine = srIn.ReadLine()
         End While
@@ -511,7 +511,7 @@ Partial Module DataMining
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             sRawData = sRawData.Substring(iSecondTab)
-            swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
+            swOut.WriteLine(iEntries & vbTab & Format(fTotalAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(4) / iEntries, "0.0000") & sRawData)
         End If
         swOut.Close()
         srIn.Close()
