@@ -139,8 +139,8 @@ Partial Module DataMining
         Dim iEntries As Integer
         Dim iCMRead(,) As Integer
         Dim iCM(,) As Integer
-        Dim m_ClassValues2() As Integer
-        Dim m_Weights() As Integer
+        Dim iCorrectClasses() As Integer
+        Dim iPredictedClasses() As Integer
         Dim iCol As Integer
         Dim iRow As Integer
         Dim iCM_N As Integer
@@ -157,7 +157,7 @@ Partial Module DataMining
             If Not bNonCMFileClosed AndAlso sLine.IndexOf("Correctly Classified Instances") = -1 Then
                 swNoCM.WriteLine(sLine)
             ElseIf sLine.IndexOf("=== Confusion Matrix ===") = 0 Then
-                ReadNextConfusionMatrixFromFile(srFile, m_ClassValues2, m_Weights, iCMRead, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srFile, iCorrectClasses, iPredictedClasses, iCMRead, iCM_N, iEntries)
                 If bFirstPass Then
                     ' The sum is sized by the first matrix, so no later matrix in the file may be
                     ' larger than it.
@@ -298,7 +298,7 @@ Partial Module DataMining
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(ByRef sInputResults As String, ByRef swOutput As System.IO.StreamWriter)
         Dim sPosNeg As String
         Dim srResults As System.IO.StreamReader
-        Dim iEntries As Integer, iCM(,) As Integer, m_ClassValues2() As Integer, m_Weights() As Integer
+        Dim iEntries As Integer, iCM(,) As Integer, iCorrectClasses() As Integer, iPredictedClasses() As Integer
         Dim iCM_N As Integer
         Dim fCorrelation As Double, fMeanAbsoluteDeviation As Double, fAbsMeanPercentError As Double
         Dim iCorrect As Integer, iWithin1 As Integer
@@ -309,15 +309,15 @@ Partial Module DataMining
             ReadClassificationInfoPosNeg(srResults, sResultsFile, sAlgorithm, iFeatures, sPosNeg)
             If sResultsFile <> "" Then
                 ' Reads from the same stream, so the next info read continues after this matrix.
-                ReadNextConfusionMatrixFromFile(srResults, m_ClassValues2, m_Weights, iCM, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srResults, iCorrectClasses, iPredictedClasses, iCM, iCM_N, iEntries)
                 ' Sections with at most one entry, or a matrix of size 1 or less, are skipped
                 ' without writing a row.
                 If iEntries > 1 And iCM_N > 1 Then
-                    fCorrelation = f_Correlation(m_ClassValues2, m_Weights, iEntries)
-                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(m_ClassValues2, m_Weights, iEntries)
-                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(m_ClassValues2, m_Weights, iEntries)
-                    iCorrect = i_Correct(m_ClassValues2, m_Weights, iEntries)
-                    iWithin1 = i_Within1(m_ClassValues2, m_Weights, iEntries)
+                    fCorrelation = f_Correlation(iCorrectClasses, iPredictedClasses, iEntries)
+                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(iCorrectClasses, iPredictedClasses, iEntries)
+                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
+                    iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
+                    iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
                     ' Column order must match the Case 1 headings, which include Polarity.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & sPosNeg & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
@@ -329,7 +329,7 @@ Partial Module DataMining
 
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFileScale(ByRef sInputResults As String, ByRef swOutput As System.IO.StreamWriter)
         Dim srResults As System.IO.StreamReader
-        Dim iEntries As Integer, iCM(,) As Integer, m_ClassValues2() As Integer, m_Weights() As Integer
+        Dim iEntries As Integer, iCM(,) As Integer, iCorrectClasses() As Integer, iPredictedClasses() As Integer
         Dim iCM_N As Integer
         Dim fCorrelation As Double, fMeanAbsoluteDeviation As Double, fAbsMeanPercentError As Double
         Dim iCorrect As Integer, iWithin1 As Integer
@@ -339,13 +339,13 @@ Partial Module DataMining
         Do
             ReadClassificationInfoScale(srResults, sResultsFile, sAlgorithm, iFeatures)
             If sResultsFile <> "" Then
-                ReadNextConfusionMatrixFromFile(srResults, m_ClassValues2, m_Weights, iCM, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srResults, iCorrectClasses, iPredictedClasses, iCM, iCM_N, iEntries)
                 If iEntries > 1 And iCM_N > 1 Then
-                    fCorrelation = f_Correlation(m_ClassValues2, m_Weights, iEntries)
-                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(m_ClassValues2, m_Weights, iEntries)
-                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(m_ClassValues2, m_Weights, iEntries)
-                    iCorrect = i_Correct(m_ClassValues2, m_Weights, iEntries)
-                    iWithin1 = i_Within1(m_ClassValues2, m_Weights, iEntries)
+                    fCorrelation = f_Correlation(iCorrectClasses, iPredictedClasses, iEntries)
+                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(iCorrectClasses, iPredictedClasses, iEntries)
+                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
+                    iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
+                    iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
                     ' Column order must match the Case 2 headings, which have no Polarity column.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
