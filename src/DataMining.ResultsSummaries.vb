@@ -228,9 +228,9 @@ Partial Module DataMining
         SummariseMLAccuracyFromAllRawResultsInOneFile_Headings(iClassificationType, swOutput)
         ' Any other type leaves an empty output file.
         Select Case iClassificationType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(sInputResultsFile, swOutput)
-            Case 2
+            Case CLASSIFY_SCALE
                 SummariseMLAccuracyFromAllRawResultsInOneFileScale(sInputResultsFile, swOutput)
         End Select
         swOutput.Close()
@@ -262,10 +262,10 @@ Partial Module DataMining
                 frmSenti.pbProgress.Value = iEach
                 Application.DoEvents()
                 Select Case iClassificationType
-                    Case 1
+                    Case CLASSIFY_POS_NEG
                         SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(fsFiles(iEach), swOutput)
                         Application.DoEvents()
-                    Case 2
+                    Case CLASSIFY_SCALE
                         SummariseMLAccuracyFromAllRawResultsInOneFileScale(fsFiles(iEach), swOutput)
                         Application.DoEvents()
                 End Select
@@ -280,7 +280,7 @@ Partial Module DataMining
 
     'hard coded for now
     Private Function i_DetectSentimentClassificationTypeOfResultsFile(ByRef sInputResultsFile As String) As Integer
-        Return 2
+        Return CLASSIFY_SCALE
     End Function
 
     ''' <summary>
@@ -288,9 +288,9 @@ Partial Module DataMining
     ''' </summary>
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFile_Headings(ByVal iClassificationType As Integer, ByRef swOutput As System.IO.StreamWriter)
         Select Case iClassificationType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 swOutput.WriteLine("Correlation" & vbTab & "MeanAbsoluteDeviation" & vbTab & "Exact" & vbTab & "Within1" & vbTab & "AbsoluteMeanPercentageError" & vbTab & "Algorithm" & vbTab & "Polarity" & vbTab & "Features" & vbTab & "InputFilename" & vbTab & "Data")
-            Case 2
+            Case CLASSIFY_SCALE
                 swOutput.WriteLine("Correlation" & vbTab & "MeanAbsoluteDeviation" & vbTab & "Exact" & vbTab & "Within1" & vbTab & "AbsoluteMeanPercentageError" & vbTab & "Algorithm" & vbTab & "Features" & vbTab & "InputFilename" & vbTab & "Data")
         End Select
     End Sub
