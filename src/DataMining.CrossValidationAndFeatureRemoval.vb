@@ -174,15 +174,15 @@ Partial Module DataMining
                 ' Model and prediction names derive from the train and eval names, so the learn
                 ' line must run before the classify line in the batch.
                 Dim sSVMlightTrainFile As String = s_ChopFileNameExtension(sArffFileTrain)
-                Dim sModelfile As String = sSVMlightTrainFile & "_model"
+                Dim sModelFile As String = sSVMlightTrainFile & "_model"
                 Dim sSVMlightEvalFile As String = s_ChopFileNameExtension(sArffFileEval)
                 Dim sPredictionFile As String = sSVMlightEvalFile & "_prediction"
                 ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffFileTrain, sSVMlightTrainFile)
                 ConvertArffToSVMlightWithoutLoadingIntoMemory(sArffFileEval, sSVMlightEvalFile)
                 System.Windows.Forms.Application.DoEvents()
                 ' swBatchCommands is used without a Nothing check, so callers must pass a writer.
-                swBatchCommands.WriteLine(sgSVMLightLearnCommand & """" & sSVMlightTrainFile & """ """ & sModelfile & """")
-                swBatchCommands.WriteLine(sgSVMLightClassifyCommand & """" & sSVMlightEvalFile & """ """ & sModelfile & """ """ & sPredictionFile & """")
+                swBatchCommands.WriteLine(sgSVMLightLearnCommand & """" & sSVMlightTrainFile & """ """ & sModelFile & """")
+                swBatchCommands.WriteLine(sgSVMLightClassifyCommand & """" & sSVMlightEvalFile & """ """ & sModelFile & """ """ & sPredictionFile & """")
                 ' Once the ARFF pair is deleted, only the SVMlight files remain for this fold.
                 System.IO.File.Delete(sArffFileTrain)
                 System.IO.File.Delete(sArffFileEval)
@@ -421,7 +421,7 @@ Partial Module DataMining
         Dim iCopies(10000) As Integer
         Dim sName(10000) As String
         Dim sFileName(10000) As String
-        Dim ftotal(10000) As Double
+        Dim fTotal(10000) As Double
         Dim iPerm() As Integer
         Dim sNameCopy() As String
         Dim fMeanAcc() As Double
@@ -432,7 +432,7 @@ Partial Module DataMining
         Dim iCurrentCopyPtr As Integer
         Dim iDone() As Integer
 
-        Call ReadMLArrays(sResultsFile, iFeatures, iCopies, iIDCount, sName, sFileName, ftotal)
+        Call ReadMLArrays(sResultsFile, iFeatures, iCopies, iIDCount, sName, sFileName, fTotal)
 
         ReDim iPerm(iIDCount + 1)
         ReDim iDone(iIDCount + 1)
@@ -450,7 +450,7 @@ Partial Module DataMining
         ' Entry 1 is read before the loop, so at least one parsed result row is assumed.
         sCurrentNameGroup = sName(iPerm(1))
         ' Mean over copies, so three rows of 80, 82 and 84 give 246 / 3 = 82.0000.
-        fMeanAcc(iCurrentCopyPtr) = ftotal(iPerm(iCount)) / iCopies(iPerm(iCount))
+        fMeanAcc(iCurrentCopyPtr) = fTotal(iPerm(iCount)) / iCopies(iPerm(iCount))
         sNameCopy(iCurrentCopyPtr) = sName(iPerm(iCount)) & vbTab & iFeatures(iPerm(iCount)) & vbTab & Format(fMeanAcc(iCurrentCopyPtr), "00.0000") & vbTab & sFileName(iPerm(iCount))
         For iCount = 2 To iIDCount
             If sCurrentNameGroup = sName(iPerm(iCount)) Then
@@ -469,7 +469,7 @@ Partial Module DataMining
                 iCurrentCopyPtr = 1
                 sCurrentNameGroup = sName(iPerm(iCount))
             End If
-            fMeanAcc(iCurrentCopyPtr) = ftotal(iPerm(iCount)) / iCopies(iPerm(iCount))
+            fMeanAcc(iCurrentCopyPtr) = fTotal(iPerm(iCount)) / iCopies(iPerm(iCount))
             sNameCopy(iCurrentCopyPtr) = sName(iPerm(iCount)) & vbTab & iFeatures(iPerm(iCount)) & vbTab & Format(fMeanAcc(iCurrentCopyPtr), "00.0000") & vbTab & sFileName(iPerm(iCount))
         Next iCount
 
@@ -490,7 +490,7 @@ Partial Module DataMining
     ''' Only lines with at least six tab-separated fields count. Field 0 is the dataset, 2 the
     ''' feature count, 3 the accuracy and 5 the file name.
     ''' </summary>
-    Private Sub ReadMLArrays(ByRef sResultsFile As String, ByRef iFeatures() As Integer, ByRef iCopies() As Integer, ByRef iIDCount As Integer, ByRef sName() As String, ByRef sFileName() As String, ByRef ftotal() As Double)
+    Private Sub ReadMLArrays(ByRef sResultsFile As String, ByRef iFeatures() As Integer, ByRef iCopies() As Integer, ByRef iIDCount As Integer, ByRef sName() As String, ByRef sFileName() As String, ByRef fTotal() As Double)
         Dim i As Integer
 
         Dim srReader As System.IO.StreamReader
@@ -513,7 +513,7 @@ Partial Module DataMining
                             iCopies(i) += 1
                             ' The last character of field 3 is dropped before Val, so "85.5%"
                             ' gives 85.5.
-                            ftotal(i) += Val(sLines(3).Substring(0, sLines(3).Length - 1))
+                            fTotal(i) += Val(sLines(3).Substring(0, sLines(3).Length - 1))
                             bFound = True
                             Exit For
                         End If
@@ -521,7 +521,7 @@ Partial Module DataMining
                     If bFound = False Then
                         iIDCount += 1
                         iCopies(iIDCount) = 1
-                        ftotal(iIDCount) = Val(sLines(3).Substring(0, sLines(3).Length - 1))
+                        fTotal(iIDCount) = Val(sLines(3).Substring(0, sLines(3).Length - 1))
                         iFeatures(iIDCount) = iFeature
                         ' The file name is kept from the first row of each pair only.
                         sFileName(iIDCount) = sLines(5)
