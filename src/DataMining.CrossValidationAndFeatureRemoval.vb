@@ -270,7 +270,6 @@ Partial Module DataMining
         Dim i As Integer
         Dim sAttributes1() As String
         Dim iReplacementAttribute() As Integer
-        Dim iPtr As Integer
         Dim srPatternFile As System.IO.StreamReader
         Dim swNewArffFile As System.IO.StreamWriter
         Dim j As Integer
@@ -286,8 +285,7 @@ Partial Module DataMining
         For i = 1 To iAttributeCount1
             ' A position of zero or less means the attribute is not in the trie, and its column
             ' gets " 0".
-            iPtr = i_GetTriePositionForString(sAttributes1(i), sReplacementAttributes, iReplacementAttributesLessPtr, iReplacementAttributesMorePtr, iReplacementAttributesCount, False)
-            iReplacementAttribute(i) = iPtr
+            iReplacementAttribute(i) = i_GetTriePositionForString(sAttributes1(i), sReplacementAttributes, iReplacementAttributesLessPtr, iReplacementAttributesMorePtr, iReplacementAttributesCount, False)
         Next i
 
         For i = 1 To iReplacementDataCount
