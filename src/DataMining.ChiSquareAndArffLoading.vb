@@ -442,7 +442,7 @@ Partial Module DataMining
         ' Size limit per block, in elements. It is kept as a Double so the product below cannot
         ' overflow Integer.
         Dim dbMaxData As Double = 2 ^ 32 - 1   '4294967295;
-        Dim iDataCount2FINAL As Integer
+        Dim iDataCount2Final As Integer
         Dim bVerboseTextLabels As Integer
         ' Adds 1 to each count because the arrays run from 0 to n inclusive.
         If ((dbAttributesCount + 1) * (dbDataCountAll + 1) < dbMaxData) Then
@@ -464,33 +464,33 @@ Partial Module DataMining
                 End
             End Try
 
-            iDataCount2FINAL = iDataCountAll - iDataCount1Final
+            iDataCount2Final = iDataCountAll - iDataCount1Final
             ' Blocks 2 and 3 are capped at the size of block 1. Any remaining rows go to block 4,
             ' and if they do not fit, loading stops.
-            If iDataCount2FINAL > iDataCount1Final Then iDataCount2FINAL = iDataCount1Final
+            If iDataCount2Final > iDataCount1Final Then iDataCount2Final = iDataCount1Final
             Try
-                ReDim iData2(iAttributesCount, iDataCount2FINAL)
+                ReDim iData2(iAttributesCount, iDataCount2Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData2(iAttributesCount, iDataCount2Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
             End Try
 
-            Dim iDataCount3FINAL As Integer = iDataCountAll - iDataCount1Final - iDataCount2FINAL
-            If iDataCount3FINAL > iDataCount1Final Then iDataCount3FINAL = iDataCount1Final
+            Dim iDataCount3Final As Integer = iDataCountAll - iDataCount1Final - iDataCount2Final
+            If iDataCount3Final > iDataCount1Final Then iDataCount3Final = iDataCount1Final
             Try
-                ReDim iData3(iAttributesCount, iDataCount3FINAL)
+                ReDim iData3(iAttributesCount, iDataCount3Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData3(iAttributesCount, iDataCount3Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
             End Try
 
-            Dim iDataCount4FINAL As Integer = iDataCountAll - iDataCount1Final - iDataCount2FINAL - iDataCount3FINAL
-            If iDataCount4FINAL > iDataCount1Final Then
+            Dim iDataCount4Final As Integer = iDataCountAll - iDataCount1Final - iDataCount2Final - iDataCount3Final
+            If iDataCount4Final > iDataCount1Final Then
                 MsgBox("Too much data to load.")
                 End
             End If
             Try
-                ReDim iData4(iAttributesCount, iDataCount4FINAL)
+                ReDim iData4(iAttributesCount, iDataCount4Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData4(iAttributesCount, iDataCount4Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
@@ -500,9 +500,9 @@ Partial Module DataMining
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
         LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
-        ' iDataCount2FINAL stays 0 when everything fits in one block, and that selects the
+        ' iDataCount2Final stays 0 when everything fits in one block, and that selects the
         ' single-array loader.
-        If iDataCount2FINAL = 0 Then
+        If iDataCount2Final = 0 Then
             LoadArffData(srArff, iAttributesCount, iData1, iDataCount1)
         Else
             LoadArffData_Multi(srArff, iAttributesCount, iData1, iDataCount1, iData2, iDataCount2, iData3, iDataCount3, iData4, iDataCount4)
