@@ -77,35 +77,35 @@ Partial Module DataMining
     Private Sub SaveCategoryFrequenciesAndChiSq(ByRef iWordCatCount As Integer(,), ByRef iCategoryFreq() As Integer, ByRef sWord() As String, ByVal iWordCount As Integer, ByRef sCategories() As String, ByVal iCategoryCount As Integer, ByVal iMinTextsToPrintWord As Integer, ByRef sSaveFile As String)
         Dim iTotalCat As Integer
         Dim fChi As Single
-        Dim srOut As IO.StreamWriter = New IO.StreamWriter(sSaveFile)
+        Dim swOut As IO.StreamWriter = New IO.StreamWriter(sSaveFile)
         Dim iCat, iWord As Integer
 
-        srOut.Write("Word")
+        swOut.Write("Word")
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab + sCategories(i))
+            swOut.Write(vbTab + sCategories(i))
         Next
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab + sCategories(i) + "_chisq")
+            swOut.Write(vbTab + sCategories(i) + "_chisq")
         Next
-        srOut.WriteLine()
-        srOut.Write("CAT TOTAL")
+        swOut.WriteLine()
+        swOut.Write("CAT TOTAL")
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab & iCategoryFreq(i))
+            swOut.Write(vbTab & iCategoryFreq(i))
             iTotalCat += iCategoryFreq(i)
         Next
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab)
+            swOut.Write(vbTab)
         Next
-        srOut.WriteLine()
+        swOut.WriteLine()
         For iWord = 1 To iWordCount
             Dim iTextsContainingWord As Integer = 0
             For iCat = 1 To iCategoryCount
                 iTextsContainingWord = iTextsContainingWord + iWordCatCount(iCat, iWord)
             Next
             If iTextsContainingWord >= iMinTextsToPrintWord Then
-                srOut.Write((sWord(iWord)))
+                swOut.Write((sWord(iWord)))
                 For iCat = 1 To iCategoryCount
-                    srOut.Write(vbTab + CStr(iWordCatCount(iCat, iWord)))
+                    swOut.Write(vbTab + CStr(iWordCatCount(iCat, iWord)))
                 Next
                 For iCat = 1 To iCategoryCount
                     ' Builds a 2x2 table: a = texts in the category with the word, b = texts in
@@ -113,12 +113,12 @@ Partial Module DataMining
                     ' it. For example, a category of 100 texts out of 1000, and a word in 30 texts
                     ' (20 of them in the category), gives a=20, b=80, c=10, d=890.
                     fChi = f_ChiSq(iWordCatCount(iCat, iWord), iCategoryFreq(iCat) - iWordCatCount(iCat, iWord), iTextsContainingWord - iWordCatCount(iCat, iWord), iTotalCat - iCategoryFreq(iCat) - iTextsContainingWord + iWordCatCount(iCat, iWord))
-                    srOut.Write(vbTab + Format(fChi, "0.000"))
+                    swOut.Write(vbTab + Format(fChi, "0.000"))
                 Next
-                srOut.WriteLine()
+                swOut.WriteLine()
             End If
         Next
-        srOut.Close()
+        swOut.Close()
     End Sub
 
     Function f_ChiSq(ByRef iAo As Integer, ByRef iBo As Integer, ByRef iCo As Integer, ByRef iDo As Integer) As Single
@@ -517,25 +517,25 @@ Partial Module DataMining
         'iAttributesCount is feature count
 
         Dim i, iDataPoint As Integer
-        Dim srArff As IO.StreamWriter
-        srArff = New IO.StreamWriter(sArffFile)
+        Dim swArff As IO.StreamWriter
+        swArff = New IO.StreamWriter(sArffFile)
         ' The header is written only when it is not Nothing and not empty.
-        If Not sHeader Is Nothing AndAlso sHeader <> "" Then srArff.WriteLine(sHeader)
+        If Not sHeader Is Nothing AndAlso sHeader <> "" Then swArff.WriteLine(sHeader)
         ' Element 0 is written first, before attributes 1 to iAttributesCount.
-        srArff.WriteLine((sAttributes(0)))
+        swArff.WriteLine((sAttributes(0)))
         For i = 1 To iAttributesCount
-            srArff.WriteLine(sAttributes(i))
+            swArff.WriteLine(sAttributes(i))
         Next
-        srArff.WriteLine("@data")
+        swArff.WriteLine("@data")
         For iDataPoint = 1 To iDataCount
             ' Values are comma-separated, and the last attribute ends the line without a trailing
             ' comma.
             For i = 1 To iAttributesCount - 1
-                srArff.Write(CStr(iDataValue(i, iDataPoint)) & ",")
+                swArff.Write(CStr(iDataValue(i, iDataPoint)) & ",")
             Next i
-            srArff.WriteLine(iDataValue(iAttributesCount, iDataPoint))
+            swArff.WriteLine(iDataValue(iAttributesCount, iDataPoint))
         Next
-        srArff.Close()
+        swArff.Close()
     End Sub
 
 End Module
