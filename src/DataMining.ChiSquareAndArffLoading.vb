@@ -103,7 +103,7 @@ Partial Module DataMining
                 iTextsContainingWord = iTextsContainingWord + iWordCatCount(iCat, iWord)
             Next
             If iTextsContainingWord >= iMinTextsToPrintWord Then
-                swOut.Write((sWord(iWord)))
+                swOut.Write(sWord(iWord))
                 For iCat = 1 To iCategoryCount
                     swOut.Write(vbTab + CStr(iWordCatCount(iCat, iWord)))
                 Next
@@ -522,7 +522,7 @@ Partial Module DataMining
         ' The header is written only when it is not Nothing and not empty.
         If Not sHeader Is Nothing AndAlso sHeader <> "" Then swArff.WriteLine(sHeader)
         ' Element 0 is written first, before attributes 1 to iAttributesCount.
-        swArff.WriteLine((sAttributes(0)))
+        swArff.WriteLine(sAttributes(0))
         For i = 1 To iAttributesCount
             swArff.WriteLine(sAttributes(i))
         Next
