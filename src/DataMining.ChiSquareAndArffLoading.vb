@@ -125,44 +125,44 @@ Partial Module DataMining
         'Returns the Chi-Squared score for a Neyman's 2-cell measure with 1-df
         'Equation (4) page 18
 
-        Dim iEa, iEb, iEc, iEd As Single     'expected frequencies from zeros
+        Dim fEa, fEb, fEc, fEd As Single     'expected frequencies from zeros
         ' Singles keep the products below from overflowing Integer and avoid integer division.
-        Dim iA, iB, iC, iD As Single         'Input variables
+        Dim fA, fB, fC, fD As Single         'Input variables
         Dim fTotalCases As Single
         Dim fYates As Single
 
-        iA = iAo : iB = iBo : iC = iCo : iD = iDo    'Assign input values to these variables
+        fA = iAo : fB = iBo : fC = iCo : fD = iDo    'Assign input values to these variables
 
         'find total cases
         fTotalCases = iAo + iBo + iCo + iDo
 
         'find expectations
-        iEa = (iA + iB) * (iA + iC) / (fTotalCases)
-        iEb = (iA + iB) * (iB + iD) / (fTotalCases)
-        iEc = (iC + iD) * (iA + iC) / (fTotalCases)
-        iEd = (iC + iD) * (iB + iD) / (fTotalCases)
+        fEa = (fA + fB) * (fA + fC) / (fTotalCases)
+        fEb = (fA + fB) * (fB + fD) / (fTotalCases)
+        fEc = (fC + fD) * (fA + fC) / (fTotalCases)
+        fEd = (fC + fD) * (fB + fD) / (fTotalCases)
 
         'Yates' correction for frequencies in 2-cell measures
-        If iEa = 0 Then Return 0
-        If iEb = 0 Then Return 0
-        If iEc = 0 Then Return 0
-        If iEd = 0 Then Return 0
+        If fEa = 0 Then Return 0
+        If fEb = 0 Then Return 0
+        If fEc = 0 Then Return 0
+        If fEd = 0 Then Return 0
         ' Any expected value below 5 switches on the correction. fYates only acts as a flag; the
         ' 0.5 is written into the formula. In the example above, Ea = 100*30/1000 = 3, so the
         ' correction is used.
-        If iEa < 5 Then
+        If fEa < 5 Then
             fYates = 0.5
-        ElseIf iEb < 5 Then
+        ElseIf fEb < 5 Then
             fYates = 0.5
-        ElseIf iEc < 5 Then
+        ElseIf fEc < 5 Then
             fYates = 0.5
-        ElseIf iEd < 5 Then
+        ElseIf fEd < 5 Then
             fYates = 0.5
         End If
         If fYates > 0 Then
-            Return ((Math.Abs(iEa - iA) - 0.5) ^ 2) / iEa + ((Math.Abs(iEb - iB) - 0.5) ^ 2) / iEb + ((Math.Abs(iEc - iC) - 0.5) ^ 2) / iEc + ((Math.Abs(iEd - iD) - 0.5) ^ 2) / iEd   'Yates score with correction
+            Return ((Math.Abs(fEa - fA) - 0.5) ^ 2) / fEa + ((Math.Abs(fEb - fB) - 0.5) ^ 2) / fEb + ((Math.Abs(fEc - fC) - 0.5) ^ 2) / fEc + ((Math.Abs(fEd - fD) - 0.5) ^ 2) / fEd   'Yates score with correction
         Else
-            Return ((iEa - iA) ^ 2) / iEa + ((iEb - iB) ^ 2) / iEb + ((iEc - iC) ^ 2) / iEc + ((iEd - iD) ^ 2) / iEd   'Chi-Squared score for a Neyman's 2-cell measure with 1-df
+            Return ((fEa - fA) ^ 2) / fEa + ((fEb - fB) ^ 2) / fEb + ((fEc - fC) ^ 2) / fEc + ((fEd - fD) ^ 2) / fEd   'Chi-Squared score for a Neyman's 2-cell measure with 1-df
         End If
         'Returns Chi-Squared score for a Neyman's 2-cell measure with 1-df
     End Function
