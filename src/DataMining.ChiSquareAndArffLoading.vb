@@ -291,7 +291,7 @@ Partial Module DataMining
         ReDim sAttributes(iAttributesCount)
         ReDim iAttributesLessPtr(iAttributesCount)
         ReDim iAttributesMorePtr(iAttributesCount)
-        Dim bVerboseTextLabels As Integer
+        Dim iLinesSkippedAtStart As Integer
 
         Try
             ' The allocation is inside Try so a file too large for memory ends the program with a
@@ -307,7 +307,7 @@ Partial Module DataMining
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
         ' The same reader is passed on, so data reading starts where attribute reading stopped.
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
         LoadArffData(srArff, iAttributesCount, iData, iDataCount)
         srArff.Close()
     End Sub
@@ -321,7 +321,7 @@ Partial Module DataMining
         ReDim iAttributesMorePtr(iAttributesCount)
 
         iNonZeroDataCount += 1
-        Dim bVerboseTextLabels As Integer
+        Dim iLinesSkippedAtStart As Integer
         'NOTE SOME predictive power added from code that fills the zero slot
         'Shouldn't have to use this line, but otherwise there is a data reading bug with blanks filling value zero
         Try
@@ -337,7 +337,7 @@ Partial Module DataMining
         End Try
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
         LoadArffDataSparse(srArff, iAttributesCount, iNonZeroData, iNonZeroDataRow, iNonZeroDataAttribute, iNonZeroDataAttributeIndex, iNonZeroDataCount)
         srArff.Close()
     End Sub
@@ -443,7 +443,7 @@ Partial Module DataMining
         ' overflow Integer.
         Dim dbMaxData As Double = 2 ^ 32 - 1   '4294967295;
         Dim iDataCount2Final As Integer
-        Dim bVerboseTextLabels As Integer
+        Dim iLinesSkippedAtStart As Integer
         ' Adds 1 to each count because the arrays run from 0 to n inclusive.
         If ((dbAttributesCount + 1) * (dbDataCountAll + 1) < dbMaxData) Then
             Try
@@ -499,7 +499,7 @@ Partial Module DataMining
         End If
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
         ' iDataCount2Final stays 0 when everything fits in one block, and that selects the
         ' single-array loader.
         If iDataCount2Final = 0 Then
