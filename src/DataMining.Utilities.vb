@@ -142,7 +142,7 @@ ByRef sArffFile As String)
     ''' Reads the ARFF preamble up to the data section. sAttributes and the trie arrays must already
     ''' be large enough for every attribute in the file.
     ''' </summary>
-    Public Sub LoadArffAttributes(ByRef srArffIn As System.IO.StreamReader, ByRef sHeader As String, ByRef sAttributes() As String, ByRef AttributesLessPtr() As Integer, ByRef iAttributesMorePtr() As Integer, ByRef iAttributesCount As Integer, ByRef iLinesSkippedAtStart As Integer)
+    Public Sub LoadArffAttributes(ByRef srArffIn As System.IO.StreamReader, ByRef sHeader As String, ByRef sAttributes() As String, ByRef iAttributesLessPtr() As Integer, ByRef iAttributesMorePtr() As Integer, ByRef iAttributesCount As Integer, ByRef iLinesSkippedAtStart As Integer)
         Dim sLine As String
         Dim iOldAttributesCount As Integer
 
@@ -160,7 +160,7 @@ ByRef sArffFile As String)
                     iOldAttributesCount = iAttributesCount
                     ' A new attribute raises iAttributesCount, so an unchanged count means this
                     ' line is already in the trie.
-                    i_GetTriePositionForString(sLine, sAttributes, AttributesLessPtr, iAttributesMorePtr, iAttributesCount, True)
+                    i_GetTriePositionForString(sLine, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, True)
                     If iOldAttributesCount = iAttributesCount Then MsgBox("Fatal error! Attribute found twice in file: " + sLine)
                 ElseIf iAttributesCount = 0 Then
                     If sHeader = "" Then
