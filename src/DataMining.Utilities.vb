@@ -184,8 +184,8 @@ ByRef sArffFile As String)
         Dim iFilePos As Integer
         Dim iCorpusAttributesCount As Integer
         Dim sCorpusAttributes() As String
-        Dim iCorpusAttributesMorePtr() As Integer
         Dim iCorpusAttributesLessPtr() As Integer
+        Dim iCorpusAttributesMorePtr() As Integer
         Dim iCorpusDataValues(,) As Integer
         Dim iCorpusDataCount As Integer
         Dim sCorpusHeader As String
@@ -197,7 +197,7 @@ ByRef sArffFile As String)
         frmForm.Text = "Loading " + sReplacementFile
         ' DoEvents lets the form repaint the new title before the load blocks.
         Application.DoEvents()
-        LoadARFF(sReplacementFile, sCorpusHeader, sCorpusAttributes, iCorpusAttributesMorePtr, iCorpusAttributesLessPtr, iCorpusAttributesCount, iCorpusDataValues, iCorpusDataCount)
+        LoadARFF(sReplacementFile, sCorpusHeader, sCorpusAttributes, iCorpusAttributesLessPtr, iCorpusAttributesMorePtr, iCorpusAttributesCount, iCorpusDataValues, iCorpusDataCount)
 
         '******For all 10-fold files in the proposed eval corpus find the replcement data
         'must account for attributes out of order
@@ -224,7 +224,7 @@ ByRef sArffFile As String)
             ' Only names containing "foldeval" after the first character are replaced. Other .arff
             ' files in the folder are left as they are.
             If sArffPart.IndexOf("foldeval") > 0 Then
-                SaveReplacementDataForFeaturesFoundInPatternFile(sCorpusAttributes, iCorpusAttributesMorePtr, iCorpusAttributesLessPtr, _
+                SaveReplacementDataForFeaturesFoundInPatternFile(sCorpusAttributes, iCorpusAttributesLessPtr, iCorpusAttributesMorePtr, _
                                               iCorpusAttributesCount, iCorpusDataValues, iCorpusDataCount, sEvalFiles(iFile), _
                                               sEvalFiles(iFile) + ".temp", frmForm)
                 ' File.Move fails if the target exists, so the original is deleted first. A
