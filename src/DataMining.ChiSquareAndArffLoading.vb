@@ -42,8 +42,8 @@ Partial Module DataMining
                     ' These locals have no initializer, so Visual Basic keeps their values from
                     ' one line to the next: the word buffer is allocated on the first text and
                     ' then reused.
-                    Dim iUniqueUnigramPointer As Integer
-                    SplitLineIntoUniqueWordList(sLineSplit(iTextCol), sWordsOnLine, iWordCountOnLine, iUniqueUnigramPointer)
+                    Dim iWordsOnLineMax As Integer
+                    SplitLineIntoUniqueWordList(sLineSplit(iTextCol), sWordsOnLine, iWordCountOnLine, iWordsOnLineMax)
                     ' A text counts toward its category total only if it has at least one word,
                     ' which keeps the totals consistent with the word counts used in the
                     ' chi-squared table.
