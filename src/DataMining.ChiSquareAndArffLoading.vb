@@ -42,8 +42,8 @@ Partial Module DataMining
                     ' These locals have no initializer, so Visual Basic keeps their values from
                     ' one line to the next: the word buffer is allocated on the first text and
                     ' then reused.
-                    Dim iUniqueUnigramPointer As Integer
-                    SplitLineIntoUniqueWordList(sLineSplit(iTextCol), sWordsOnLine, iWordCountOnLine, iUniqueUnigramPointer)
+                    Dim iWordsOnLineMax As Integer
+                    SplitLineIntoUniqueWordList(sLineSplit(iTextCol), sWordsOnLine, iWordCountOnLine, iWordsOnLineMax)
                     ' A text counts toward its category total only if it has at least one word,
                     ' which keeps the totals consistent with the word counts used in the
                     ' chi-squared table.
@@ -77,35 +77,35 @@ Partial Module DataMining
     Private Sub SaveCategoryFrequenciesAndChiSq(ByRef iWordCatCount As Integer(,), ByRef iCategoryFreq() As Integer, ByRef sWord() As String, ByVal iWordCount As Integer, ByRef sCategories() As String, ByVal iCategoryCount As Integer, ByVal iMinTextsToPrintWord As Integer, ByRef sSaveFile As String)
         Dim iTotalCat As Integer
         Dim fChi As Single
-        Dim srOut As IO.StreamWriter = New IO.StreamWriter(sSaveFile)
+        Dim swOut As IO.StreamWriter = New IO.StreamWriter(sSaveFile)
         Dim iCat, iWord As Integer
 
-        srOut.Write("Word")
+        swOut.Write("Word")
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab + sCategories(i))
+            swOut.Write(vbTab + sCategories(i))
         Next
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab + sCategories(i) + "_chisq")
+            swOut.Write(vbTab + sCategories(i) + "_chisq")
         Next
-        srOut.WriteLine()
-        srOut.Write("CAT TOTAL")
+        swOut.WriteLine()
+        swOut.Write("CAT TOTAL")
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab & iCategoryFreq(i))
+            swOut.Write(vbTab & iCategoryFreq(i))
             iTotalCat += iCategoryFreq(i)
         Next
         For i As Integer = 1 To iCategoryCount
-            srOut.Write(vbTab)
+            swOut.Write(vbTab)
         Next
-        srOut.WriteLine()
+        swOut.WriteLine()
         For iWord = 1 To iWordCount
             Dim iTextsContainingWord As Integer = 0
             For iCat = 1 To iCategoryCount
                 iTextsContainingWord = iTextsContainingWord + iWordCatCount(iCat, iWord)
             Next
             If iTextsContainingWord >= iMinTextsToPrintWord Then
-                srOut.Write((sWord(iWord)))
+                swOut.Write(sWord(iWord))
                 For iCat = 1 To iCategoryCount
-                    srOut.Write(vbTab + CStr(iWordCatCount(iCat, iWord)))
+                    swOut.Write(vbTab + CStr(iWordCatCount(iCat, iWord)))
                 Next
                 For iCat = 1 To iCategoryCount
                     ' Builds a 2x2 table: a = texts in the category with the word, b = texts in
@@ -113,56 +113,56 @@ Partial Module DataMining
                     ' it. For example, a category of 100 texts out of 1000, and a word in 30 texts
                     ' (20 of them in the category), gives a=20, b=80, c=10, d=890.
                     fChi = f_ChiSq(iWordCatCount(iCat, iWord), iCategoryFreq(iCat) - iWordCatCount(iCat, iWord), iTextsContainingWord - iWordCatCount(iCat, iWord), iTotalCat - iCategoryFreq(iCat) - iTextsContainingWord + iWordCatCount(iCat, iWord))
-                    srOut.Write(vbTab + Format(fChi, "0.000"))
+                    swOut.Write(vbTab + Format(fChi, "0.000"))
                 Next
-                srOut.WriteLine()
+                swOut.WriteLine()
             End If
         Next
-        srOut.Close()
+        swOut.Close()
     End Sub
 
     Function f_ChiSq(ByRef iAo As Integer, ByRef iBo As Integer, ByRef iCo As Integer, ByRef iDo As Integer) As Single
         'Returns the Chi-Squared score for a Neyman's 2-cell measure with 1-df
         'Equation (4) page 18
 
-        Dim iEa, iEb, iEc, iEd As Single     'expected frequencies from zeros
+        Dim fEa, fEb, fEc, fEd As Single     'expected frequencies from zeros
         ' Singles keep the products below from overflowing Integer and avoid integer division.
-        Dim iA, iB, iC, iD As Single         'Input variables
+        Dim fA, fB, fC, fD As Single         'Input variables
         Dim fTotalCases As Single
         Dim fYates As Single
 
-        iA = iAo : iB = iBo : iC = iCo : iD = iDo    'Assign input values to these variables
+        fA = iAo : fB = iBo : fC = iCo : fD = iDo    'Assign input values to these variables
 
         'find total cases
         fTotalCases = iAo + iBo + iCo + iDo
 
         'find expectations
-        iEa = (iA + iB) * (iA + iC) / (fTotalCases)
-        iEb = (iA + iB) * (iB + iD) / (fTotalCases)
-        iEc = (iC + iD) * (iA + iC) / (fTotalCases)
-        iEd = (iC + iD) * (iB + iD) / (fTotalCases)
+        fEa = (fA + fB) * (fA + fC) / (fTotalCases)
+        fEb = (fA + fB) * (fB + fD) / (fTotalCases)
+        fEc = (fC + fD) * (fA + fC) / (fTotalCases)
+        fEd = (fC + fD) * (fB + fD) / (fTotalCases)
 
         'Yates' correction for frequencies in 2-cell measures
-        If iEa = 0 Then Return 0
-        If iEb = 0 Then Return 0
-        If iEc = 0 Then Return 0
-        If iEd = 0 Then Return 0
+        If fEa = 0 Then Return 0
+        If fEb = 0 Then Return 0
+        If fEc = 0 Then Return 0
+        If fEd = 0 Then Return 0
         ' Any expected value below 5 switches on the correction. fYates only acts as a flag; the
         ' 0.5 is written into the formula. In the example above, Ea = 100*30/1000 = 3, so the
         ' correction is used.
-        If iEa < 5 Then
+        If fEa < 5 Then
             fYates = 0.5
-        ElseIf iEb < 5 Then
+        ElseIf fEb < 5 Then
             fYates = 0.5
-        ElseIf iEc < 5 Then
+        ElseIf fEc < 5 Then
             fYates = 0.5
-        ElseIf iEd < 5 Then
+        ElseIf fEd < 5 Then
             fYates = 0.5
         End If
         If fYates > 0 Then
-            Return ((Math.Abs(iEa - iA) - 0.5) ^ 2) / iEa + ((Math.Abs(iEb - iB) - 0.5) ^ 2) / iEb + ((Math.Abs(iEc - iC) - 0.5) ^ 2) / iEc + ((Math.Abs(iEd - iD) - 0.5) ^ 2) / iEd   'Yates score with correction
+            Return ((Math.Abs(fEa - fA) - 0.5) ^ 2) / fEa + ((Math.Abs(fEb - fB) - 0.5) ^ 2) / fEb + ((Math.Abs(fEc - fC) - 0.5) ^ 2) / fEc + ((Math.Abs(fEd - fD) - 0.5) ^ 2) / fEd   'Yates score with correction
         Else
-            Return ((iEa - iA) ^ 2) / iEa + ((iEb - iB) ^ 2) / iEb + ((iEc - iC) ^ 2) / iEc + ((iEd - iD) ^ 2) / iEd   'Chi-Squared score for a Neyman's 2-cell measure with 1-df
+            Return ((fEa - fA) ^ 2) / fEa + ((fEb - fB) ^ 2) / fEb + ((fEc - fC) ^ 2) / fEc + ((fEd - fD) ^ 2) / fEd   'Chi-Squared score for a Neyman's 2-cell measure with 1-df
         End If
         'Returns Chi-Squared score for a Neyman's 2-cell measure with 1-df
     End Function
@@ -291,7 +291,7 @@ Partial Module DataMining
         ReDim sAttributes(iAttributesCount)
         ReDim iAttributesLessPtr(iAttributesCount)
         ReDim iAttributesMorePtr(iAttributesCount)
-        Dim bVerboseTextLabels As Integer
+        Dim iLinesSkippedAtStart As Integer
 
         Try
             ' The allocation is inside Try so a file too large for memory ends the program with a
@@ -307,7 +307,7 @@ Partial Module DataMining
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
         ' The same reader is passed on, so data reading starts where attribute reading stopped.
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
         LoadArffData(srArff, iAttributesCount, iData, iDataCount)
         srArff.Close()
     End Sub
@@ -321,7 +321,7 @@ Partial Module DataMining
         ReDim iAttributesMorePtr(iAttributesCount)
 
         iNonZeroDataCount += 1
-        Dim bVerboseTextLabels As Integer
+        Dim iLinesSkippedAtStart As Integer
         'NOTE SOME predictive power added from code that fills the zero slot
         'Shouldn't have to use this line, but otherwise there is a data reading bug with blanks filling value zero
         Try
@@ -337,7 +337,7 @@ Partial Module DataMining
         End Try
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
         LoadArffDataSparse(srArff, iAttributesCount, iNonZeroData, iNonZeroDataRow, iNonZeroDataAttribute, iNonZeroDataAttributeIndex, iNonZeroDataCount)
         srArff.Close()
     End Sub
@@ -442,8 +442,8 @@ Partial Module DataMining
         ' Size limit per block, in elements. It is kept as a Double so the product below cannot
         ' overflow Integer.
         Dim dbMaxData As Double = 2 ^ 32 - 1   '4294967295;
-        Dim iDataCount2FINAL As Integer
-        Dim bVerboseTextLabels As Integer
+        Dim iDataCount2Final As Integer
+        Dim iLinesSkippedAtStart As Integer
         ' Adds 1 to each count because the arrays run from 0 to n inclusive.
         If ((dbAttributesCount + 1) * (dbDataCountAll + 1) < dbMaxData) Then
             Try
@@ -464,33 +464,33 @@ Partial Module DataMining
                 End
             End Try
 
-            iDataCount2FINAL = iDataCountAll - iDataCount1Final
+            iDataCount2Final = iDataCountAll - iDataCount1Final
             ' Blocks 2 and 3 are capped at the size of block 1. Any remaining rows go to block 4,
             ' and if they do not fit, loading stops.
-            If iDataCount2FINAL > iDataCount1Final Then iDataCount2FINAL = iDataCount1Final
+            If iDataCount2Final > iDataCount1Final Then iDataCount2Final = iDataCount1Final
             Try
-                ReDim iData2(iAttributesCount, iDataCount2FINAL)
+                ReDim iData2(iAttributesCount, iDataCount2Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData2(iAttributesCount, iDataCount2Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
             End Try
 
-            Dim iDataCount3FINAL As Integer = iDataCountAll - iDataCount1Final - iDataCount2FINAL
-            If iDataCount3FINAL > iDataCount1Final Then iDataCount3FINAL = iDataCount1Final
+            Dim iDataCount3Final As Integer = iDataCountAll - iDataCount1Final - iDataCount2Final
+            If iDataCount3Final > iDataCount1Final Then iDataCount3Final = iDataCount1Final
             Try
-                ReDim iData3(iAttributesCount, iDataCount3FINAL)
+                ReDim iData3(iAttributesCount, iDataCount3Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData3(iAttributesCount, iDataCount3Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
             End Try
 
-            Dim iDataCount4FINAL As Integer = iDataCountAll - iDataCount1Final - iDataCount2FINAL - iDataCount3FINAL
-            If iDataCount4FINAL > iDataCount1Final Then
+            Dim iDataCount4Final As Integer = iDataCountAll - iDataCount1Final - iDataCount2Final - iDataCount3Final
+            If iDataCount4Final > iDataCount1Final Then
                 MsgBox("Too much data to load.")
                 End
             End If
             Try
-                ReDim iData4(iAttributesCount, iDataCount4FINAL)
+                ReDim iData4(iAttributesCount, iDataCount4Final)
             Catch ex As Exception
                 MsgBox("System error with ReDim iData4(iAttributesCount, iDataCount4Final) on File " & sArffFile & vbCrLf & ex.Message)
                 End
@@ -499,10 +499,10 @@ Partial Module DataMining
         End If
 
         Dim srArff As IO.StreamReader = New IO.StreamReader(sArffFile)
-        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, bVerboseTextLabels)
-        ' iDataCount2FINAL stays 0 when everything fits in one block, and that selects the
+        LoadArffAttributes(srArff, sHeader, sAttributes, iAttributesLessPtr, iAttributesMorePtr, iAttributesCount, iLinesSkippedAtStart)
+        ' iDataCount2Final stays 0 when everything fits in one block, and that selects the
         ' single-array loader.
-        If iDataCount2FINAL = 0 Then
+        If iDataCount2Final = 0 Then
             LoadArffData(srArff, iAttributesCount, iData1, iDataCount1)
         Else
             LoadArffData_Multi(srArff, iAttributesCount, iData1, iDataCount1, iData2, iDataCount2, iData3, iDataCount3, iData4, iDataCount4)
@@ -517,25 +517,25 @@ Partial Module DataMining
         'iAttributesCount is feature count
 
         Dim i, iDataPoint As Integer
-        Dim srArff As IO.StreamWriter
-        srArff = New IO.StreamWriter(sArffFile)
+        Dim swArff As IO.StreamWriter
+        swArff = New IO.StreamWriter(sArffFile)
         ' The header is written only when it is not Nothing and not empty.
-        If Not sHeader Is Nothing AndAlso sHeader <> "" Then srArff.WriteLine(sHeader)
+        If Not sHeader Is Nothing AndAlso sHeader <> "" Then swArff.WriteLine(sHeader)
         ' Element 0 is written first, before attributes 1 to iAttributesCount.
-        srArff.WriteLine((sAttributes(0)))
+        swArff.WriteLine(sAttributes(0))
         For i = 1 To iAttributesCount
-            srArff.WriteLine(sAttributes(i))
+            swArff.WriteLine(sAttributes(i))
         Next
-        srArff.WriteLine("@data")
+        swArff.WriteLine("@data")
         For iDataPoint = 1 To iDataCount
             ' Values are comma-separated, and the last attribute ends the line without a trailing
             ' comma.
             For i = 1 To iAttributesCount - 1
-                srArff.Write(CStr(iDataValue(i, iDataPoint)) & ",")
+                swArff.Write(CStr(iDataValue(i, iDataPoint)) & ",")
             Next i
-            srArff.WriteLine(iDataValue(iAttributesCount, iDataPoint))
+            swArff.WriteLine(iDataValue(iAttributesCount, iDataPoint))
         Next
-        srArff.Close()
+        swArff.Close()
     End Sub
 
 End Module

@@ -139,8 +139,8 @@ Partial Module DataMining
         Dim iEntries As Integer
         Dim iCMRead(,) As Integer
         Dim iCM(,) As Integer
-        Dim m_ClassValues2() As Integer
-        Dim m_Weights() As Integer
+        Dim iCorrectClasses() As Integer
+        Dim iPredictedClasses() As Integer
         Dim iCol As Integer
         Dim iRow As Integer
         Dim iCM_N As Integer
@@ -157,7 +157,7 @@ Partial Module DataMining
             If Not bNonCMFileClosed AndAlso sLine.IndexOf("Correctly Classified Instances") = -1 Then
                 swNoCM.WriteLine(sLine)
             ElseIf sLine.IndexOf("=== Confusion Matrix ===") = 0 Then
-                ReadNextConfusionMatrixFromFile(srFile, m_ClassValues2, m_Weights, iCMRead, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srFile, iCorrectClasses, iPredictedClasses, iCMRead, iCM_N, iEntries)
                 If bFirstPass Then
                     ' The sum is sized by the first matrix, so no later matrix in the file may be
                     ' larger than it.
@@ -228,9 +228,9 @@ Partial Module DataMining
         SummariseMLAccuracyFromAllRawResultsInOneFile_Headings(iClassificationType, swOutput)
         ' Any other type leaves an empty output file.
         Select Case iClassificationType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(sInputResultsFile, swOutput)
-            Case 2
+            Case CLASSIFY_SCALE
                 SummariseMLAccuracyFromAllRawResultsInOneFileScale(sInputResultsFile, swOutput)
         End Select
         swOutput.Close()
@@ -262,10 +262,10 @@ Partial Module DataMining
                 frmSenti.pbProgress.Value = iEach
                 Application.DoEvents()
                 Select Case iClassificationType
-                    Case 1
+                    Case CLASSIFY_POS_NEG
                         SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(fsFiles(iEach), swOutput)
                         Application.DoEvents()
-                    Case 2
+                    Case CLASSIFY_SCALE
                         SummariseMLAccuracyFromAllRawResultsInOneFileScale(fsFiles(iEach), swOutput)
                         Application.DoEvents()
                 End Select
@@ -280,7 +280,7 @@ Partial Module DataMining
 
     'hard coded for now
     Private Function i_DetectSentimentClassificationTypeOfResultsFile(ByRef sInputResultsFile As String) As Integer
-        Return 2
+        Return CLASSIFY_SCALE
     End Function
 
     ''' <summary>
@@ -288,9 +288,9 @@ Partial Module DataMining
     ''' </summary>
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFile_Headings(ByVal iClassificationType As Integer, ByRef swOutput As System.IO.StreamWriter)
         Select Case iClassificationType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 swOutput.WriteLine("Correlation" & vbTab & "MeanAbsoluteDeviation" & vbTab & "Exact" & vbTab & "Within1" & vbTab & "AbsoluteMeanPercentageError" & vbTab & "Algorithm" & vbTab & "Polarity" & vbTab & "Features" & vbTab & "InputFilename" & vbTab & "Data")
-            Case 2
+            Case CLASSIFY_SCALE
                 swOutput.WriteLine("Correlation" & vbTab & "MeanAbsoluteDeviation" & vbTab & "Exact" & vbTab & "Within1" & vbTab & "AbsoluteMeanPercentageError" & vbTab & "Algorithm" & vbTab & "Features" & vbTab & "InputFilename" & vbTab & "Data")
         End Select
     End Sub
@@ -298,7 +298,7 @@ Partial Module DataMining
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFilePosNeg(ByRef sInputResults As String, ByRef swOutput As System.IO.StreamWriter)
         Dim sPosNeg As String
         Dim srResults As System.IO.StreamReader
-        Dim iEntries As Integer, iCM(,) As Integer, m_ClassValues2() As Integer, m_Weights() As Integer
+        Dim iEntries As Integer, iCM(,) As Integer, iCorrectClasses() As Integer, iPredictedClasses() As Integer
         Dim iCM_N As Integer
         Dim fCorrelation As Double, fMeanAbsoluteDeviation As Double, fAbsMeanPercentError As Double
         Dim iCorrect As Integer, iWithin1 As Integer
@@ -309,15 +309,15 @@ Partial Module DataMining
             ReadClassificationInfoPosNeg(srResults, sResultsFile, sAlgorithm, iFeatures, sPosNeg)
             If sResultsFile <> "" Then
                 ' Reads from the same stream, so the next info read continues after this matrix.
-                ReadNextConfusionMatrixFromFile(srResults, m_ClassValues2, m_Weights, iCM, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srResults, iCorrectClasses, iPredictedClasses, iCM, iCM_N, iEntries)
                 ' Sections with at most one entry, or a matrix of size 1 or less, are skipped
                 ' without writing a row.
                 If iEntries > 1 And iCM_N > 1 Then
-                    fCorrelation = f_Correlation(m_ClassValues2, m_Weights, iEntries)
-                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(m_ClassValues2, m_Weights, iEntries)
-                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(m_ClassValues2, m_Weights, iEntries)
-                    iCorrect = i_Correct(m_ClassValues2, m_Weights, iEntries)
-                    iWithin1 = i_Within1(m_ClassValues2, m_Weights, iEntries)
+                    fCorrelation = f_Correlation(iCorrectClasses, iPredictedClasses, iEntries)
+                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(iCorrectClasses, iPredictedClasses, iEntries)
+                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
+                    iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
+                    iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
                     ' Column order must match the Case 1 headings, which include Polarity.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & sPosNeg & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
@@ -329,7 +329,7 @@ Partial Module DataMining
 
     Public Sub SummariseMLAccuracyFromAllRawResultsInOneFileScale(ByRef sInputResults As String, ByRef swOutput As System.IO.StreamWriter)
         Dim srResults As System.IO.StreamReader
-        Dim iEntries As Integer, iCM(,) As Integer, m_ClassValues2() As Integer, m_Weights() As Integer
+        Dim iEntries As Integer, iCM(,) As Integer, iCorrectClasses() As Integer, iPredictedClasses() As Integer
         Dim iCM_N As Integer
         Dim fCorrelation As Double, fMeanAbsoluteDeviation As Double, fAbsMeanPercentError As Double
         Dim iCorrect As Integer, iWithin1 As Integer
@@ -339,13 +339,13 @@ Partial Module DataMining
         Do
             ReadClassificationInfoScale(srResults, sResultsFile, sAlgorithm, iFeatures)
             If sResultsFile <> "" Then
-                ReadNextConfusionMatrixFromFile(srResults, m_ClassValues2, m_Weights, iCM, iCM_N, iEntries)
+                ReadNextConfusionMatrixFromFile(srResults, iCorrectClasses, iPredictedClasses, iCM, iCM_N, iEntries)
                 If iEntries > 1 And iCM_N > 1 Then
-                    fCorrelation = f_Correlation(m_ClassValues2, m_Weights, iEntries)
-                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(m_ClassValues2, m_Weights, iEntries)
-                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(m_ClassValues2, m_Weights, iEntries)
-                    iCorrect = i_Correct(m_ClassValues2, m_Weights, iEntries)
-                    iWithin1 = i_Within1(m_ClassValues2, m_Weights, iEntries)
+                    fCorrelation = f_Correlation(iCorrectClasses, iPredictedClasses, iEntries)
+                    fAbsMeanPercentError = f_AbsoluteMeanPercentageError(iCorrectClasses, iPredictedClasses, iEntries)
+                    fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
+                    iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
+                    iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
                     ' Column order must match the Case 2 headings, which have no Polarity column.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
@@ -452,10 +452,10 @@ Partial Module DataMining
         Dim srIn As System.IO.StreamReader
         Dim swOut As System.IO.StreamWriter
         Dim sLine As String
-        Dim fTotalaAcc(4) As Double
+        Dim fTotalAcc(4) As Double
         Dim sData() As String
         Dim sRawData As String, iTab, iSecondTab As Integer
-        Dim sInputfileTemp, sMethodTemp, sPolarityTemp, sDataTemp As String
+        Dim sInputFileTemp, sMethodTemp, sPolarityTemp, sDataTemp As String
 
         srIn = New System.IO.StreamReader(sSummaryFile)
         swOut = New System.IO.StreamWriter(sAverageFile)
@@ -470,7 +470,7 @@ Partial Module DataMining
                 sData = sLine.Split(vbTab)
                 ' Groups only consecutive rows whose fields 5 to 8 (after the five measures) match
                 ' the group's first row. A key that reappears after a different row starts a new group.
-                If sInputfileTemp <> sData(5) OrElse sMethodTemp <> sData(6) OrElse sDataTemp <> sData(7) OrElse sPolarityTemp <> sData(8) Then
+                If sInputFileTemp <> sData(5) OrElse sMethodTemp <> sData(6) OrElse sDataTemp <> sData(7) OrElse sPolarityTemp <> sData(8) Then
                     If iEntries > 0 Then
                         iTab = sRawData.IndexOf(vbTab)
                         iSecondTab = sRawData.IndexOf(vbTab, iTab + 1)
@@ -480,26 +480,26 @@ Partial Module DataMining
                         ' Keeps the group's first row from its fifth tab onwards, tab included,
                         ' so columns 0 to 4 are replaced by the five averages.
                         sRawData = sRawData.Substring(iSecondTab)
-                        swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
+                        swOut.WriteLine(iEntries & vbTab & Format(fTotalAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(4) / iEntries, "0.0000") & sRawData)
                     End If
-                    sInputfileTemp = sData(5)
+                    sInputFileTemp = sData(5)
                     sMethodTemp = sData(6)
                     sDataTemp = sData(7)
                     sPolarityTemp = sData(8)
                     iEntries = 0
-                    fTotalaAcc(0) = 0
-                    fTotalaAcc(1) = 0
-                    fTotalaAcc(2) = 0
-                    fTotalaAcc(3) = 0
-                    fTotalaAcc(4) = 0
+                    fTotalAcc(0) = 0
+                    fTotalAcc(1) = 0
+                    fTotalAcc(2) = 0
+                    fTotalAcc(3) = 0
+                    fTotalAcc(4) = 0
                     sRawData = sLine
                 End If
                 iEntries += 1
-                fTotalaAcc(0) += Val(sData(0))
-                fTotalaAcc(1) += Val(sData(1))
-                fTotalaAcc(2) += Val(sData(2))
-                fTotalaAcc(3) += Val(sData(3))
-                fTotalaAcc(4) += Val(sData(4))
+                fTotalAcc(0) += Val(sData(0))
+                fTotalAcc(1) += Val(sData(1))
+                fTotalAcc(2) += Val(sData(2))
+                fTotalAcc(3) += Val(sData(3))
+                fTotalAcc(4) += Val(sData(4))
             End If
             sLine = srIn.ReadLine()
         End While
@@ -511,7 +511,7 @@ Partial Module DataMining
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             iSecondTab = sRawData.IndexOf(vbTab, iSecondTab + 1)
             sRawData = sRawData.Substring(iSecondTab)
-            swOut.WriteLine(iEntries & vbTab & Format(fTotalaAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalaAcc(4) / iEntries, "0.0000") & sRawData)
+            swOut.WriteLine(iEntries & vbTab & Format(fTotalAcc(0) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(1) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(2) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(3) / iEntries, "0.0000") & vbTab & Format(fTotalAcc(4) / iEntries, "0.0000") & sRawData)
         End If
         swOut.Close()
         srIn.Close()
