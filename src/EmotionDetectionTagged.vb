@@ -607,13 +607,13 @@ Module EmotionDetectionTagged
         Dim i As Integer
         Dim iStartSearchAt As Integer
         Dim iEndSentenceAt As Integer
-        Dim iSentitySentenceNegative() As Integer
-        Dim iSentitySentencePositive() As Integer
+        Dim iSentenceNegative() As Integer
+        Dim iSentencePositive() As Integer
         Dim sRationaleLine As String
         Dim sTranslationLine As String
 
-        ReDim iSentitySentenceNegative(1000)
-        ReDim iSentitySentencePositive(1000)
+        ReDim iSentenceNegative(1000)
+        ReDim iSentencePositive(1000)
 
         ' Empty text returns the neutral 1 and -1 with an empty rationale and translation.
         iPositive = 1
@@ -643,7 +643,7 @@ Module EmotionDetectionTagged
             iParagraphSentenceCount += 1
             If bgDebugLogResults Then Debug.WriteLine(sTaggedText.Substring(iStartSearchAt, iEndSentenceAt - iStartSearchAt))
 
-            DetectEmotionInSentence(sTaggedText, iStartSearchAt, iEndSentenceAt, iSentitySentencePositive(iParagraphSentenceCount), iSentitySentenceNegative(iParagraphSentenceCount), sRationaleLine, sTranslationLine, iEmotionWordFreq)
+            DetectEmotionInSentence(sTaggedText, iStartSearchAt, iEndSentenceAt, iSentencePositive(iParagraphSentenceCount), iSentenceNegative(iParagraphSentenceCount), sRationaleLine, sTranslationLine, iEmotionWordFreq)
             If bgReportClassificationRationale Then
                 sEmotionRationale = sEmotionRationale & sRationaleLine
             End If
@@ -665,12 +665,12 @@ Module EmotionDetectionTagged
         iPositive = 0
         iNegative = 0
         For i = 1 To iParagraphSentenceCount
-            iTotalNegative += iSentitySentenceNegative(i)
+            iTotalNegative += iSentenceNegative(i)
             ' The minimum starts at 0, so a sentence with no scored words, whose negative is 0,
             ' never lowers it.
-            If iMinNegative > iSentitySentenceNegative(i) Then iMinNegative = iSentitySentenceNegative(i) 'Favours minimum score - can be adjusted for other options e.g. total or median sentence score
-            iTotalPositive += iSentitySentencePositive(i)
-            If iMaxPositive < iSentitySentencePositive(i) Then iMaxPositive = iSentitySentencePositive(i)
+            If iMinNegative > iSentenceNegative(i) Then iMinNegative = iSentenceNegative(i) 'Favours minimum score - can be adjusted for other options e.g. total or median sentence score
+            iTotalPositive += iSentencePositive(i)
+            If iMaxPositive < iSentencePositive(i) Then iMaxPositive = iSentencePositive(i)
         Next
         ' These are plain averages, and sentences with no scored words count as 0. Sentence
         ' positives 3 and 0 give 1.5.
