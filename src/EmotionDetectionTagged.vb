@@ -876,7 +876,7 @@ Module EmotionDetectionTagged
         Dim bLastWordNegated As Boolean
         Dim iCount As Integer, sRepeatedLetters As String
         Dim sLowerCase As String, i As Integer
-        Dim iMinDirectionChangeWord1 As Integer
+        Dim iWordsSinceNegative As Integer
 
         sRepeatedLetters = ""
         sPunctuationRepeatedLetters = ""
@@ -965,7 +965,7 @@ Module EmotionDetectionTagged
                                 'Look for negating word
                                 'The positive or negative is changed here to take negation into account. e.g.
                                 'if happy is found to be positive then *(-1) changes it to negative
-                                If fWordEmotion(iWordTotal) <> 0 AndAlso bLastWordNegated AndAlso bgNegatingWordsFlipEmotion AndAlso iMinDirectionChangeWord1 <= igMaxWordsSinceNegativeToFlip Then
+                                If fWordEmotion(iWordTotal) <> 0 AndAlso bLastWordNegated AndAlso bgNegatingWordsFlipEmotion AndAlso iWordsSinceNegative <= igMaxWordsSinceNegativeToFlip Then
                                     fWordEmotion(iWordTotal) = -fWordEmotion(iWordTotal)
                                     If bgReportClassificationRationale Then sEmotionInterpretation &= "[NegatedDueToPreviousWord]"
                                 End If
@@ -975,9 +975,9 @@ Module EmotionDetectionTagged
                                 i = i_FindStringPositionInSortedArrayWithWildcardsInArray(sLowerCase, sgNegatingWord, 1, igNegatingWordCount)
                                 If i > 0 Then
                                     bLastWordNegated = True
-                                    iMinDirectionChangeWord1 = 0
+                                    iWordsSinceNegative = 0
                                 ElseIf iLastWordBoosterStrength = 0 Or Not bgIgnoreBoosterWordsAfterNegatives Then
-                                    iMinDirectionChangeWord1 = iMinDirectionChangeWord1 + 1
+                                    iWordsSinceNegative = iWordsSinceNegative + 1
                                     'leave last negative true as two words after a negative can still be negated
                                 End If
 
