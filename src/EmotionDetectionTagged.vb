@@ -607,13 +607,13 @@ Module EmotionDetectionTagged
         Dim i As Integer
         Dim iStartSearchAt As Integer
         Dim iEndSentenceAt As Integer
-        Dim iSentitySentenceNegative() As Integer
-        Dim iSentitySentencePositive() As Integer
+        Dim iSentenceNegative() As Integer
+        Dim iSentencePositive() As Integer
         Dim sRationaleLine As String
         Dim sTranslationLine As String
 
-        ReDim iSentitySentenceNegative(1000)
-        ReDim iSentitySentencePositive(1000)
+        ReDim iSentenceNegative(1000)
+        ReDim iSentencePositive(1000)
 
         ' Empty text returns the neutral 1 and -1 with an empty rationale and translation.
         iPositive = 1
@@ -643,7 +643,7 @@ Module EmotionDetectionTagged
             iParagraphSentenceCount += 1
             If bgDebugLogResults Then Debug.WriteLine(sTaggedText.Substring(iStartSearchAt, iEndSentenceAt - iStartSearchAt))
 
-            DetectEmotionInSentence(sTaggedText, iStartSearchAt, iEndSentenceAt, iSentitySentencePositive(iParagraphSentenceCount), iSentitySentenceNegative(iParagraphSentenceCount), sRationaleLine, sTranslationLine, iEmotionWordFreq)
+            DetectEmotionInSentence(sTaggedText, iStartSearchAt, iEndSentenceAt, iSentencePositive(iParagraphSentenceCount), iSentenceNegative(iParagraphSentenceCount), sRationaleLine, sTranslationLine, iEmotionWordFreq)
             If bgReportClassificationRationale Then
                 sEmotionRationale = sEmotionRationale & sRationaleLine
             End If
@@ -665,12 +665,12 @@ Module EmotionDetectionTagged
         iPositive = 0
         iNegative = 0
         For i = 1 To iParagraphSentenceCount
-            iTotalNegative += iSentitySentenceNegative(i)
+            iTotalNegative += iSentenceNegative(i)
             ' The minimum starts at 0, so a sentence with no scored words, whose negative is 0,
             ' never lowers it.
-            If iMinNegative > iSentitySentenceNegative(i) Then iMinNegative = iSentitySentenceNegative(i) 'Favours minimum score - can be adjusted for other options e.g. total or median sentence score
-            iTotalPositive += iSentitySentencePositive(i)
-            If iMaxPositive < iSentitySentencePositive(i) Then iMaxPositive = iSentitySentencePositive(i)
+            If iMinNegative > iSentenceNegative(i) Then iMinNegative = iSentenceNegative(i) 'Favours minimum score - can be adjusted for other options e.g. total or median sentence score
+            iTotalPositive += iSentencePositive(i)
+            If iMaxPositive < iSentencePositive(i) Then iMaxPositive = iSentencePositive(i)
         Next
         ' These are plain averages, and sentences with no scored words count as 0. Sentence
         ' positives 3 and 0 give 1.5.
@@ -876,7 +876,7 @@ Module EmotionDetectionTagged
         Dim bLastWordNegated As Boolean
         Dim iCount As Integer, sRepeatedLetters As String
         Dim sLowerCase As String, i As Integer
-        Dim iMinDirectionChangeWord1 As Integer
+        Dim iWordsSinceNegative As Integer
 
         sRepeatedLetters = ""
         sPunctuationRepeatedLetters = ""
@@ -965,7 +965,7 @@ Module EmotionDetectionTagged
                                 'Look for negating word
                                 'The positive or negative is changed here to take negation into account. e.g.
                                 'if happy is found to be positive then *(-1) changes it to negative
-                                If fWordEmotion(iWordTotal) <> 0 AndAlso bLastWordNegated AndAlso bgNegatingWordsFlipEmotion AndAlso iMinDirectionChangeWord1 <= igMaxWordsSinceNegativeToFlip Then
+                                If fWordEmotion(iWordTotal) <> 0 AndAlso bLastWordNegated AndAlso bgNegatingWordsFlipEmotion AndAlso iWordsSinceNegative <= igMaxWordsSinceNegativeToFlip Then
                                     fWordEmotion(iWordTotal) = -fWordEmotion(iWordTotal)
                                     If bgReportClassificationRationale Then sEmotionInterpretation &= "[NegatedDueToPreviousWord]"
                                 End If
@@ -975,9 +975,9 @@ Module EmotionDetectionTagged
                                 i = i_FindStringPositionInSortedArrayWithWildcardsInArray(sLowerCase, sgNegatingWord, 1, igNegatingWordCount)
                                 If i > 0 Then
                                     bLastWordNegated = True
-                                    iMinDirectionChangeWord1 = 0
+                                    iWordsSinceNegative = 0
                                 ElseIf iLastWordBoosterStrength = 0 Or Not bgIgnoreBoosterWordsAfterNegatives Then
-                                    iMinDirectionChangeWord1 = iMinDirectionChangeWord1 + 1
+                                    iWordsSinceNegative = iWordsSinceNegative + 1
                                     'leave last negative true as two words after a negative can still be negated
                                 End If
 
