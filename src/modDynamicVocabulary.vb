@@ -15,7 +15,7 @@ Module modDynamicVocabulary
     Public igUseStopWords As Integer
     Private sgStopWord(50) As String
     Private igStopWordLessPtr(50) As Integer
-    Private igstopWordMorePtr(50) As Integer
+    Private igStopWordMorePtr(50) As Integer
     Private iStopWordCount As Integer
     Public igNoTripleLetters As Integer
     Public igPorterWordStemming As Integer
@@ -36,89 +36,89 @@ Module modDynamicVocabulary
         Dim sWord As String
 
         sWord = "the"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "of"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "to"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "and"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "a"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "in"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "that"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "is"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "it"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "for"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "i"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "on"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "with"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "as"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "are"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "be"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "this"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "you"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "by"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "have"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "was"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "not"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "at"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "but"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "from"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "they"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "or"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "we"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "he"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "an"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "about"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "will"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "more"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "their"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "all"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "if"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "his"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "has"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "what"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "my"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "com"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "www"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
     End Sub
 
     ''' <summary>
@@ -126,7 +126,7 @@ Module modDynamicVocabulary
     ''' as a stop word.
     ''' </summary>
     Public Function b_IsStopWord(ByVal sWord As String) As Boolean
-        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, False) > 0 Then Return True Else Return False
+        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, False) > 0 Then Return True Else Return False
     End Function
 
     Public Sub InitialiseVocabulary(ByRef sBaseFileNameAndPath As String, Optional ByRef iExpectedVocabularySize As Integer = 0, Optional ByRef iIgnoreExistingVocabulary As Integer = 0, Optional ByRef iIgnoreIfVocabularyAlreadyLoaded As Integer = 0, Optional ByVal bUseFilesToSaveAndOrLoadVocab As Boolean = True)
