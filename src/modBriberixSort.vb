@@ -589,10 +589,10 @@ Module modBriberixSort
             Else
                 srInputFile = New IO.StreamReader(sInputFile)
             End If
-        Catch InputURLLFException As System.Exception
+        Catch ex As System.Exception
             ' After the message, End stops the whole application rather than returning to the
             ' caller.
-            MsgBox("Can't open file " & sInputFile & " perhaps it does not exist or has the wrong character type?" & vbNewLine & InputURLLFException.Message, , "ReadFileSortFileSaveFile")
+            MsgBox("Can't open file " & sInputFile & " perhaps it does not exist or has the wrong character type?" & vbNewLine & ex.Message, , "ReadFileSortFileSaveFile")
             End
         End Try
         Dim sLine As String = srInputFile.ReadLine()
@@ -629,8 +629,8 @@ Module modBriberixSort
             Else
                 swOutputfile = New IO.StreamWriter(sOutputFileIfSorted, False)
             End If
-        Catch URLLFException As System.Exception
-            MsgBox("Can't open file " & sOutputFileIfSorted & " for writing" & vbNewLine & URLLFException.Message, , "ReadFileSortFileSaveFile")
+        Catch ex As System.Exception
+            MsgBox("Can't open file " & sOutputFileIfSorted & " for writing" & vbNewLine & ex.Message, , "ReadFileSortFileSaveFile")
             End
         End Try
         For iLineInFail = 1 To iLine
