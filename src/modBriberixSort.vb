@@ -577,9 +577,9 @@ Module modBriberixSort
     ''' </summary>
     Public Sub ReadFileSortFileSaveFile(ByRef sInputFile As String, ByRef sOutputFileIfSorted As String, ByVal bOpenFilesInUTF8 As Boolean)
         'Sort a lexicon file and save it if it is wrong
-        Dim iLine, iLineInFail As Integer
+        Dim iLine, iLineInFile As Integer
         Dim srInputFile As IO.StreamReader
-        Dim swOutputfile As IO.StreamWriter
+        Dim swOutputFile As IO.StreamWriter
         Dim sLines(100000) As String
         Dim bWrongOrder As Boolean
         bWrongOrder = False
@@ -611,9 +611,9 @@ Module modBriberixSort
         System.Windows.Forms.Application.DoEvents()
 
         'Sort and save output if wrong 
-        For iLineInFail = 2 To iLine 'test sort order
+        For iLineInFile = 2 To iLine 'test sort order
             ' One out-of-order pair is enough to trigger a full re-sort.
-            If sLines(iLineInFail - 1) > sLines(iLineInFail) Then
+            If sLines(iLineInFile - 1) > sLines(iLineInFile) Then
                 bWrongOrder = True
                 Exit For
             End If
@@ -625,18 +625,18 @@ Module modBriberixSort
         Try
             If bOpenFilesInUTF8 Then
                 ' False overwrites an existing output file instead of appending to it.
-                swOutputfile = New IO.StreamWriter(sOutputFileIfSorted, False, System.Text.Encoding.UTF8)
+                swOutputFile = New IO.StreamWriter(sOutputFileIfSorted, False, System.Text.Encoding.UTF8)
             Else
-                swOutputfile = New IO.StreamWriter(sOutputFileIfSorted, False)
+                swOutputFile = New IO.StreamWriter(sOutputFileIfSorted, False)
             End If
         Catch ex As System.Exception
             MsgBox("Can't open file " & sOutputFileIfSorted & " for writing" & vbNewLine & ex.Message, , "ReadFileSortFileSaveFile")
             End
         End Try
-        For iLineInFail = 1 To iLine
-            swOutputfile.WriteLine(sLines(iLineInFail))
+        For iLineInFile = 1 To iLine
+            swOutputFile.WriteLine(sLines(iLineInFile))
         Next
-        swOutputfile.Close()
+        swOutputFile.Close()
 
     End Sub
     ''' <summary>
