@@ -187,7 +187,7 @@ Module modBriberixSort
     Public Sub QuickSortNumbersWithStrings(ByRef fMainArray() As Double, ByRef sArray() As String, ByRef l As Integer, ByRef r As Integer)
         'Sorts the iMainArray Numbers but retains links with sstring
         Dim i, j As Integer
-        Dim iTemp As Double
+        Dim fTemp As Double
         Dim sTemp As String
         i = l
         j = r
@@ -203,11 +203,11 @@ Module modBriberixSort
 
             If i <= j Then
                 sTemp = sArray(i)
-                iTemp = fMainArray(i)
+                fTemp = fMainArray(i)
                 sArray(i) = sArray(j)
                 fMainArray(i) = fMainArray(j)
                 sArray(j) = sTemp
-                fMainArray(j) = iTemp
+                fMainArray(j) = fTemp
                 i = i + 1
                 j = j - 1
             End If
