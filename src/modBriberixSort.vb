@@ -900,14 +900,14 @@ Module modBriberixSort
         Dim i, j, iTemp As Integer
         i = l
         j = r
-        Dim iX As String = iArray1(iIndexArray((l + r) / 2))
-        Dim iXtime As String = iArray2(iIndexArray((l + r) / 2))
+        Dim iX As Integer = iArray1(iIndexArray((l + r) / 2))
+        Dim iX2 As Integer = iArray2(iIndexArray((l + r) / 2))
 
         Do While i <= j
-            Do While iArray1(iIndexArray(i)) < iX Or (iArray1(iIndexArray(i)) = iX And iArray2(iIndexArray(i)) < iXtime) And i < r
+            Do While iArray1(iIndexArray(i)) < iX Or (iArray1(iIndexArray(i)) = iX And iArray2(iIndexArray(i)) < iX2) And i < r
                 i = i + 1
             Loop
-            Do While iArray1(iIndexArray(j)) > iX Or (iArray1(iIndexArray(j)) = iX And iArray2(iIndexArray(j)) > iXtime) And j > l
+            Do While iArray1(iIndexArray(j)) > iX Or (iArray1(iIndexArray(j)) = iX And iArray2(iIndexArray(j)) > iX2) And j > l
                 j = j - 1
             Loop
 
