@@ -262,25 +262,25 @@ LogError:
         End If
         ' The .txt file is written anew. Its line order must match the .left.dat and .right.dat
         ' records written in the same loop.
-        Dim SWrite As New IO.StreamWriter(sgVocabSaveFileName & ".txt", False)
+        Dim swWrite As New IO.StreamWriter(sgVocabSaveFileName & ".txt", False)
         iFile = FreeFile()
         FileOpen(iFile, sgVocabSaveFileName & ".left.dat", OpenMode.Binary)
         iFile2 = FreeFile()
         FileOpen(iFile2, sgVocabSaveFileName & ".right.dat", OpenMode.Binary)
         For i = 1 To igVocabTotalWords
-            SWrite.WriteLine(sgVocab(i) & vbTab & Format(igVocabCount(i), ""))
+            swWrite.WriteLine(sgVocab(i) & vbTab & Format(igVocabCount(i), ""))
             FilePut(iFile, igLeftVocabArrayPointer(i))
             FilePut(iFile2, igRightVocabArrayPointer(i))
         Next i
         FileClose(iFile, iFile2)
-        SWrite.Close()
+        swWrite.Close()
         Exit Sub
 ' The first error is shown and the save stops, closing the files it opened.
 LogError:
         MsgBox("Error with vocabulary!" & vbCrLf & Err.Description)
         If iFile > 0 Then FileClose(iFile)
         If iFile2 > 0 Then FileClose(iFile2)
-        If Not SWrite Is Nothing Then SWrite.Close()
+        If Not swWrite Is Nothing Then swWrite.Close()
     End Sub
 
     Public Sub CopyLastSavedVocabularyToNewLocation(ByRef sNewFileNameAndPath As String)
