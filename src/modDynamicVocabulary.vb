@@ -620,7 +620,7 @@ LogError:
     ''' </summary>
     Public Function s_ConvertArrayToStringUsingVocabulary(ByRef iWordID() As Integer, ByVal iFirstWord As Integer, ByRef iLastWord As Integer, Optional ByRef iMaxWords As Integer = 0, Optional ByRef iWordIDToHighlight As Integer = 0, Optional ByRef iWordIDToIgnore As Integer = 0) As String
         Dim iWordPos As Integer
-        Dim sBuilderResultText As String
+        Dim sResultText As String
         Dim iLastWordToUse, i As Integer
 
         ' The chosen word is not marked; the start only moves so it appears near the front. For
@@ -638,9 +638,9 @@ LogError:
         ' When the first word is the ignored one, the result starts with a space because later
         ' words are appended as " " & word.
         If iWordIDToIgnore > 0 Then
-            If iLastWord >= iFirstWord AndAlso iWordID(iFirstWord) <> iWordIDToIgnore Then sBuilderResultText = sgVocab(iWordID(iFirstWord))
+            If iLastWord >= iFirstWord AndAlso iWordID(iFirstWord) <> iWordIDToIgnore Then sResultText = sgVocab(iWordID(iFirstWord))
         ElseIf iLastWord >= iFirstWord Then
-            sBuilderResultText = sgVocab(iWordID(iFirstWord))
+            sResultText = sgVocab(iWordID(iFirstWord))
         End If
 
         iLastWordToUse = iLastWord
@@ -653,15 +653,15 @@ LogError:
 
         If iWordIDToIgnore > 0 Then
             For i = iFirstWord + 1 To iLastWordToUse
-                If iWordID(i) <> iWordIDToIgnore Then sBuilderResultText = sBuilderResultText & " " & sgVocab(iWordID(i))
+                If iWordID(i) <> iWordIDToIgnore Then sResultText = sResultText & " " & sgVocab(iWordID(i))
             Next i
         Else
             For i = iFirstWord + 1 To iLastWordToUse
-                sBuilderResultText = sBuilderResultText & " " & sgVocab(iWordID(i))
+                sResultText = sResultText & " " & sgVocab(iWordID(i))
             Next i
         End If
 
-        Return sBuilderResultText
+        Return sResultText
     End Function
 
     Public Function s_PorterAlgorithm(ByVal sWord As String) As String
