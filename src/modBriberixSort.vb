@@ -187,7 +187,7 @@ Module modBriberixSort
     Public Sub QuickSortNumbersWithStrings(ByRef fMainArray() As Double, ByRef sArray() As String, ByRef l As Integer, ByRef r As Integer)
         'Sorts the iMainArray Numbers but retains links with sstring
         Dim i, j As Integer
-        Dim iTemp As Double
+        Dim fTemp As Double
         Dim sTemp As String
         i = l
         j = r
@@ -203,11 +203,11 @@ Module modBriberixSort
 
             If i <= j Then
                 sTemp = sArray(i)
-                iTemp = fMainArray(i)
+                fTemp = fMainArray(i)
                 sArray(i) = sArray(j)
                 fMainArray(i) = fMainArray(j)
                 sArray(j) = sTemp
-                fMainArray(j) = iTemp
+                fMainArray(j) = fTemp
                 i = i + 1
                 j = j - 1
             End If
@@ -577,9 +577,9 @@ Module modBriberixSort
     ''' </summary>
     Public Sub ReadFileSortFileSaveFile(ByRef sInputFile As String, ByRef sOutputFileIfSorted As String, ByVal bOpenFilesInUTF8 As Boolean)
         'Sort a lexicon file and save it if it is wrong
-        Dim iLine, iLineInFail As Integer
+        Dim iLine, iLineInFile As Integer
         Dim srInputFile As IO.StreamReader
-        Dim swOutputfile As IO.StreamWriter
+        Dim swOutputFile As IO.StreamWriter
         Dim sLines(100000) As String
         Dim bWrongOrder As Boolean
         bWrongOrder = False
@@ -589,10 +589,10 @@ Module modBriberixSort
             Else
                 srInputFile = New IO.StreamReader(sInputFile)
             End If
-        Catch InputURLLFException As System.Exception
+        Catch ex As System.Exception
             ' After the message, End stops the whole application rather than returning to the
             ' caller.
-            MsgBox("Can't open file " & sInputFile & " perhaps it does not exist or has the wrong character type?" & vbNewLine & InputURLLFException.Message, , "ReadFileSortFileSaveFile")
+            MsgBox("Can't open file " & sInputFile & " perhaps it does not exist or has the wrong character type?" & vbNewLine & ex.Message, , "ReadFileSortFileSaveFile")
             End
         End Try
         Dim sLine As String = srInputFile.ReadLine()
@@ -611,9 +611,9 @@ Module modBriberixSort
         System.Windows.Forms.Application.DoEvents()
 
         'Sort and save output if wrong 
-        For iLineInFail = 2 To iLine 'test sort order
+        For iLineInFile = 2 To iLine 'test sort order
             ' One out-of-order pair is enough to trigger a full re-sort.
-            If sLines(iLineInFail - 1) > sLines(iLineInFail) Then
+            If sLines(iLineInFile - 1) > sLines(iLineInFile) Then
                 bWrongOrder = True
                 Exit For
             End If
@@ -625,18 +625,18 @@ Module modBriberixSort
         Try
             If bOpenFilesInUTF8 Then
                 ' False overwrites an existing output file instead of appending to it.
-                swOutputfile = New IO.StreamWriter(sOutputFileIfSorted, False, System.Text.Encoding.UTF8)
+                swOutputFile = New IO.StreamWriter(sOutputFileIfSorted, False, System.Text.Encoding.UTF8)
             Else
-                swOutputfile = New IO.StreamWriter(sOutputFileIfSorted, False)
+                swOutputFile = New IO.StreamWriter(sOutputFileIfSorted, False)
             End If
-        Catch URLLFException As System.Exception
-            MsgBox("Can't open file " & sOutputFileIfSorted & " for writing" & vbNewLine & URLLFException.Message, , "ReadFileSortFileSaveFile")
+        Catch ex As System.Exception
+            MsgBox("Can't open file " & sOutputFileIfSorted & " for writing" & vbNewLine & ex.Message, , "ReadFileSortFileSaveFile")
             End
         End Try
-        For iLineInFail = 1 To iLine
-            swOutputfile.WriteLine(sLines(iLineInFail))
+        For iLineInFile = 1 To iLine
+            swOutputFile.WriteLine(sLines(iLineInFile))
         Next
-        swOutputfile.Close()
+        swOutputFile.Close()
 
     End Sub
     ''' <summary>
@@ -900,14 +900,14 @@ Module modBriberixSort
         Dim i, j, iTemp As Integer
         i = l
         j = r
-        Dim iX As String = iArray1(iIndexArray((l + r) / 2))
-        Dim iXtime As String = iArray2(iIndexArray((l + r) / 2))
+        Dim iX As Integer = iArray1(iIndexArray((l + r) / 2))
+        Dim iX2 As Integer = iArray2(iIndexArray((l + r) / 2))
 
         Do While i <= j
-            Do While iArray1(iIndexArray(i)) < iX Or (iArray1(iIndexArray(i)) = iX And iArray2(iIndexArray(i)) < iXtime) And i < r
+            Do While iArray1(iIndexArray(i)) < iX Or (iArray1(iIndexArray(i)) = iX And iArray2(iIndexArray(i)) < iX2) And i < r
                 i = i + 1
             Loop
-            Do While iArray1(iIndexArray(j)) > iX Or (iArray1(iIndexArray(j)) = iX And iArray2(iIndexArray(j)) > iXtime) And j > l
+            Do While iArray1(iIndexArray(j)) > iX Or (iArray1(iIndexArray(j)) = iX And iArray2(iIndexArray(j)) > iX2) And j > l
                 j = j - 1
             Loop
 

@@ -15,7 +15,7 @@ Module modDynamicVocabulary
     Public igUseStopWords As Integer
     Private sgStopWord(50) As String
     Private igStopWordLessPtr(50) As Integer
-    Private igstopWordMorePtr(50) As Integer
+    Private igStopWordMorePtr(50) As Integer
     Private iStopWordCount As Integer
     Public igNoTripleLetters As Integer
     Public igPorterWordStemming As Integer
@@ -36,89 +36,89 @@ Module modDynamicVocabulary
         Dim sWord As String
 
         sWord = "the"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "of"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "to"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "and"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "a"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "in"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "that"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "is"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "it"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "for"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "i"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "on"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "with"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "as"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "are"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "be"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "this"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "you"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "by"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "have"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "was"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "not"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "at"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "but"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "from"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "they"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "or"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "we"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "he"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "an"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "about"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "will"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "more"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "their"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "all"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "if"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "his"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "has"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "what"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "my"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "com"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
         sWord = "www"
-        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, True)
+        i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, True)
     End Sub
 
     ''' <summary>
@@ -126,7 +126,7 @@ Module modDynamicVocabulary
     ''' as a stop word.
     ''' </summary>
     Public Function b_IsStopWord(ByVal sWord As String) As Boolean
-        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igstopWordMorePtr, iStopWordCount, False) > 0 Then Return True Else Return False
+        If i_GetTriePositionForString(sWord, sgStopWord, igStopWordLessPtr, igStopWordMorePtr, iStopWordCount, False) > 0 Then Return True Else Return False
     End Function
 
     Public Sub InitialiseVocabulary(ByRef sBaseFileNameAndPath As String, Optional ByRef iExpectedVocabularySize As Integer = 0, Optional ByRef iIgnoreExistingVocabulary As Integer = 0, Optional ByRef iIgnoreIfVocabularyAlreadyLoaded As Integer = 0, Optional ByVal bUseFilesToSaveAndOrLoadVocab As Boolean = True)
@@ -262,25 +262,25 @@ LogError:
         End If
         ' The .txt file is written anew. Its line order must match the .left.dat and .right.dat
         ' records written in the same loop.
-        Dim SWrite As New IO.StreamWriter(sgVocabSaveFileName & ".txt", False)
+        Dim swWrite As New IO.StreamWriter(sgVocabSaveFileName & ".txt", False)
         iFile = FreeFile()
         FileOpen(iFile, sgVocabSaveFileName & ".left.dat", OpenMode.Binary)
         iFile2 = FreeFile()
         FileOpen(iFile2, sgVocabSaveFileName & ".right.dat", OpenMode.Binary)
         For i = 1 To igVocabTotalWords
-            SWrite.WriteLine(sgVocab(i) & vbTab & Format(igVocabCount(i), ""))
+            swWrite.WriteLine(sgVocab(i) & vbTab & Format(igVocabCount(i), ""))
             FilePut(iFile, igLeftVocabArrayPointer(i))
             FilePut(iFile2, igRightVocabArrayPointer(i))
         Next i
         FileClose(iFile, iFile2)
-        SWrite.Close()
+        swWrite.Close()
         Exit Sub
 ' The first error is shown and the save stops, closing the files it opened.
 LogError:
         MsgBox("Error with vocabulary!" & vbCrLf & Err.Description)
         If iFile > 0 Then FileClose(iFile)
         If iFile2 > 0 Then FileClose(iFile2)
-        If Not SWrite Is Nothing Then SWrite.Close()
+        If Not swWrite Is Nothing Then swWrite.Close()
     End Sub
 
     Public Sub CopyLastSavedVocabularyToNewLocation(ByRef sNewFileNameAndPath As String)
@@ -620,7 +620,7 @@ LogError:
     ''' </summary>
     Public Function s_ConvertArrayToStringUsingVocabulary(ByRef iWordID() As Integer, ByVal iFirstWord As Integer, ByRef iLastWord As Integer, Optional ByRef iMaxWords As Integer = 0, Optional ByRef iWordIDToHighlight As Integer = 0, Optional ByRef iWordIDToIgnore As Integer = 0) As String
         Dim iWordPos As Integer
-        Dim sBuilderResultText As String
+        Dim sResultText As String
         Dim iLastWordToUse, i As Integer
 
         ' The chosen word is not marked; the start only moves so it appears near the front. For
@@ -638,9 +638,9 @@ LogError:
         ' When the first word is the ignored one, the result starts with a space because later
         ' words are appended as " " & word.
         If iWordIDToIgnore > 0 Then
-            If iLastWord >= iFirstWord AndAlso iWordID(iFirstWord) <> iWordIDToIgnore Then sBuilderResultText = sgVocab(iWordID(iFirstWord))
+            If iLastWord >= iFirstWord AndAlso iWordID(iFirstWord) <> iWordIDToIgnore Then sResultText = sgVocab(iWordID(iFirstWord))
         ElseIf iLastWord >= iFirstWord Then
-            sBuilderResultText = sgVocab(iWordID(iFirstWord))
+            sResultText = sgVocab(iWordID(iFirstWord))
         End If
 
         iLastWordToUse = iLastWord
@@ -653,15 +653,15 @@ LogError:
 
         If iWordIDToIgnore > 0 Then
             For i = iFirstWord + 1 To iLastWordToUse
-                If iWordID(i) <> iWordIDToIgnore Then sBuilderResultText = sBuilderResultText & " " & sgVocab(iWordID(i))
+                If iWordID(i) <> iWordIDToIgnore Then sResultText = sResultText & " " & sgVocab(iWordID(i))
             Next i
         Else
             For i = iFirstWord + 1 To iLastWordToUse
-                sBuilderResultText = sBuilderResultText & " " & sgVocab(iWordID(i))
+                sResultText = sResultText & " " & sgVocab(iWordID(i))
             Next i
         End If
 
-        Return sBuilderResultText
+        Return sResultText
     End Function
 
     Public Function s_PorterAlgorithm(ByVal sWord As String) As String
