@@ -225,15 +225,15 @@ Partial Public Class frmSentiStrengthMain
         Dim sTaggedText As String
         Dim iJobsDone As Integer
 
-        Dim sFemaleMaleOrNot As String
-        Dim sSpokenLanguage As String
+        Dim sEmotionRationale As String
+        Dim sTranslation As String
         Dim sGender As String
         Dim sLanguage As String
 
-        Dim iPosPUnormed As Integer
-        Dim iNegNnormed As Integer
+        Dim iPositive As Integer
+        Dim iNegative As Integer
 
-        Dim adataToReceive As String
+        Dim sChunkReceived As String
 
         'Initialise stuff required to see assess sentiment (in case it takes a long time to load - client may time out)
         InitialiseSlangLookupTable(False)
@@ -261,30 +261,30 @@ Partial Public Class frmSentiStrengthMain
                 ' You could also user server.AcceptSocket() here. 
 
                 client = server.AcceptTcpClient()
-                adataToReceive = Nothing
+                sChunkReceived = Nothing
                 Dim sbDataToReceive As New System.Text.StringBuilder(1000)
 
                 ' Get a stream object for reading and writing 
                 Dim stream As System.Net.Sockets.NetworkStream = client.GetStream()
-                Dim i_DataRead As Integer
+                Dim iBytesRead As Integer
                 ' Loop to receive all the data sent by the client. 
-                i_DataRead = stream.Read(bytes, 0, bytes.Length)
+                iBytesRead = stream.Read(bytes, 0, bytes.Length)
                 ' Reading goes on only while bytes are already waiting in the stream; once none
                 ' are buffered the loop ends and the text is whatever has arrived so far.
-                Do While (i_DataRead <> 0)
+                Do While (iBytesRead <> 0)
                     ' ASCII decoding turns every byte above 127 into "?", so non-ASCII text
                     ' reaches the scoring with those characters replaced.
-                    adataToReceive = System.Text.Encoding.ASCII.GetString(bytes, 0, i_DataRead)
-                    sbDataToReceive.Append(adataToReceive)
+                    sChunkReceived = System.Text.Encoding.ASCII.GetString(bytes, 0, iBytesRead)
+                    sbDataToReceive.Append(sChunkReceived)
 
-                    Dim temp() As Byte = System.Text.Encoding.ASCII.GetBytes(adataToReceive)
+                    Dim temp() As Byte = System.Text.Encoding.ASCII.GetBytes(sChunkReceived)
 
                     If stream.CanRead AndAlso stream.DataAvailable Then
                         'read more data
-                        i_DataRead = stream.Read(bytes, 0, bytes.Length)
+                        iBytesRead = stream.Read(bytes, 0, bytes.Length)
                     Else
 
-                        i_DataRead = 0
+                        iBytesRead = 0
                     End If
                 Loop
                 Dim sDataToReceive As String
@@ -292,8 +292,8 @@ Partial Public Class frmSentiStrengthMain
 
                 'no data received - ping to check still alice
                 If sDataToReceive = "" Then
-                    iPosPUnormed = 1
-                    iNegNnormed = -1
+                    iPositive = 1
+                    iNegative = -1
                 Else 'process text
                     ' The tags are removed so they are not scored as words.
                     If (sDataToReceive.IndexOf("<input>") >= 0) Then sDataToReceive = sDataToReceive.Replace("<input>", "")
@@ -309,7 +309,7 @@ Partial Public Class frmSentiStrengthMain
                     Dim dOverallPos As Double = 0
                     Dim dOverallNeg As Double = 0
                     'all results are stored in the tagging class for access at the end
-                    DetectEmotionInText2(sTaggedText, iPosPUnormed, iNegNnormed, sFemaleMaleOrNot, sSpokenLanguage, intEmo, dOverallPos, dOverallNeg)
+                    DetectEmotionInText2(sTaggedText, iPositive, iNegative, sEmotionRationale, sTranslation, intEmo, dOverallPos, dOverallNeg)
 
                     ' Only non-empty texts are counted as jobs.
                     iJobsDone += 1
@@ -317,8 +317,8 @@ Partial Public Class frmSentiStrengthMain
                 End If
                 ' Send back a response.
                 Dim msg() As Byte = System.Text.Encoding.ASCII.GetBytes("<output>" & vbCrLf & vbTab _
-                    & "<positive>" & iPosPUnormed & "</positive>" & vbCrLf & vbTab & _
-                    "<negative>" & -iNegNnormed & "</negative>" _
+                    & "<positive>" & iPositive & "</positive>" & vbCrLf & vbTab & _
+                    "<negative>" & -iNegative & "</negative>" _
                     & vbCrLf & "</output>")
                 stream.Write(msg, 0, msg.Length)
                 ' Each connection carries one request; the client is closed after the single
