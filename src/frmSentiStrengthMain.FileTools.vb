@@ -311,10 +311,9 @@ Partial Public Class frmSentiStrengthMain
             ' the folder name prefixed again.
             If ((sOriginalName.IndexOf("all_results.txt") >= 0) OrElse (sOriginalName.IndexOf("results_summary.txt") >= 0) OrElse (sOriginalName.IndexOf("about.txt") >= 0)) Then
 
-                Dim sTempName As String = s_GetFileNameOfFile(sDataFolder)
                 ' For example, "all_results.txt" in subfolder "run1" becomes "run1
                 ' all_results.txt" in place, and is then copied under that name.
-                Dim sNewName As String = sDataFolder & "\" & sTempName & " " & sOriginalName
+                Dim sNewName As String = sDataFolder & "\" & s_GetFileNameOfFile(sDataFolder) & " " & sOriginalName
                 System.IO.File.Move(sFiles(i), sNewName)
                 System.Windows.Forms.Application.DoEvents()
                 Dim sCopyName As String = sResultsFolder & "\" & s_GetFileNameOfFile(sNewName)

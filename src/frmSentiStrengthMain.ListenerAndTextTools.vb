@@ -277,8 +277,6 @@ Partial Public Class frmSentiStrengthMain
                     sChunkReceived = System.Text.Encoding.ASCII.GetString(bytes, 0, iBytesRead)
                     sbDataToReceive.Append(sChunkReceived)
 
-                    Dim temp() As Byte = System.Text.Encoding.ASCII.GetBytes(sChunkReceived)
-
                     If stream.CanRead AndAlso stream.DataAvailable Then
                         'read more data
                         iBytesRead = stream.Read(bytes, 0, bytes.Length)

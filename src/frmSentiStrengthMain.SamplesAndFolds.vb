@@ -156,12 +156,10 @@ Partial Public Class frmSentiStrengthMain
         Dim rRand(iLines + 1) As Double
         Dim iUseOrder(iLines + 1) As Integer
         Application.DoEvents()
-        Dim sOutputFiles, sInputFile As String
+        Dim sOutputFiles As String
         ' Fold files are named prefix & rep & "train" & fold & ".txt", for example
         ' "..._3train7.txt" for replication 3, fold 7.
         sOutputFiles = s_ChopFileNameExtension(sFileName) & "_"
-        sInputFile = s_GetFileNameOfFile(sFileName)
-        Dim sShortFile1 As String = s_ChopFileNameExtension(sInputFile)
         Dim ToReadIn As New StreamReader(sFileName)
         Dim fwTrainOut(iFoldsCount) As StreamWriter
         Dim fwEvalOut(iFoldsCount) As StreamWriter
