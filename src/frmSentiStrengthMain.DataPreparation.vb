@@ -39,9 +39,9 @@ Partial Public Class frmSentiStrengthMain
         If Not Integer.TryParse(InputBox("Which column contains the rating/sentiment?" & vbCrLf & sColumnNames, , "17"), iRatingCol) Then Exit Sub
         Dim fMinRating As Double
         ' Val returns 0 for text that does not start with a number.
-        fMinRating = CDbl(Val(InputBox("What is the minimum rating/sentiment allowed?", , "10")))
+        fMinRating = Val(InputBox("What is the minimum rating/sentiment allowed?", , "10"))
         Dim fMaxRating As Double
-        fMaxRating = CDbl(Val(InputBox("What is the MAXimum rating/sentiment allowed?", , "50")))
+        fMaxRating = Val(InputBox("What is the MAXimum rating/sentiment allowed?", , "50"))
         ' Also prevents a zero range, which the worker divides by.
         If fMaxRating <= fMinRating Then MsgBox("The minumum rating must be less than the maximum rating") : Exit Sub
 

@@ -124,7 +124,7 @@ Partial Public Class frmSentiStrengthMain
                 nEntries = 0
                 sResultMessages = ""
                 MakeEqualSampleRandomSubset(sFileNames(i), sOutputFileName, nSampleSize, nEntries, sResultMessages)
-                Me.Text = (System.Windows.Forms.Application.ProductName)
+                Me.Text = System.Windows.Forms.Application.ProductName
                 Me.Cursor = Cursors.Default
             Next i
 
@@ -160,7 +160,7 @@ Partial Public Class frmSentiStrengthMain
             Me.Text = "Working..."
             Me.Cursor = Cursors.WaitCursor
             MakeCopyOfFile2IgnoringFile1(sFileName1ToIgnore, sFileName2ToCopy, sFilteredFileName)
-            Me.Text = (System.Windows.Forms.Application.ProductName)
+            Me.Text = System.Windows.Forms.Application.ProductName
             Me.Cursor = Cursors.Arrow
 
         End While
@@ -281,7 +281,7 @@ Partial Public Class frmSentiStrengthMain
         System.Windows.Forms.Application.DoEvents()
         RenameAndCopyResultsFilesToResultsFolderAllSubfolders(fbdFolderBrowser.SelectedPath)
         Me.Cursor = Cursors.Default
-        Me.Text = (System.Windows.Forms.Application.ProductName)
+        Me.Text = System.Windows.Forms.Application.ProductName
         MsgBox("Finished RenameAndCopyResults for " & fbdFolderBrowser.SelectedPath)
     End Sub
     Public Sub RenameAndCopyResultsFilesToResultsFolderAllSubfolders(ByRef sMainFolder As String)
