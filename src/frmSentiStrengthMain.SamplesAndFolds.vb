@@ -23,7 +23,7 @@ Partial Public Class frmSentiStrengthMain
         Dim iRatingValues(iMaxRatings) As Integer
         Dim iRatingCounts(iMaxRatings) As Integer
 
-        Dim iMaxRating As Integer
+        Dim iDistinctRatings As Integer
         Dim iLineCount As Integer
         Dim sLine As String
         Dim srIn As New StreamReader(sInputFile)
@@ -36,7 +36,7 @@ Partial Public Class frmSentiStrengthMain
                 Dim iRating As Integer = Val(sLine.Substring(0, iTabPos))
                 iLineCount += 1
                 Dim bFound As Boolean = False
-                For i As Integer = 1 To iMaxRating
+                For i As Integer = 1 To iDistinctRatings
                     If iRating = iRatingValues(i) Then
                         iLineRating(iLineCount) = i
                         iRatingCounts(i) += 1
@@ -47,10 +47,10 @@ Partial Public Class frmSentiStrengthMain
                 ' Ratings get indexes 1, 2, 3... in order of first appearance, and sRatings lists
                 ' them in that order.
                 If Not bFound Then
-                    iMaxRating += 1
-                    iLineRating(iLineCount) = iMaxRating
-                    iRatingValues(iMaxRating) = iRating
-                    iRatingCounts(iMaxRating) += 1
+                    iDistinctRatings += 1
+                    iLineRating(iLineCount) = iDistinctRatings
+                    iRatingValues(iDistinctRatings) = iRating
+                    iRatingCounts(iDistinctRatings) += 1
                 End If
             End If
             sLine = srIn.ReadLine
@@ -61,7 +61,7 @@ Partial Public Class frmSentiStrengthMain
         ' If no line had a rating, the minimum stays 0 and nothing is written.
         iMinRatingCount = iRatingCounts(1)
         sRatings = iRatingValues(1)
-        For i As Integer = 2 To iMaxRating
+        For i As Integer = 2 To iDistinctRatings
             sRatings &= ", " & iRatingValues(i)
             If iMinRatingCount >= iRatingCounts(i) Then iMinRatingCount = iRatingCounts(i)
         Next
@@ -78,7 +78,7 @@ Partial Public Class frmSentiStrengthMain
         'generate random sort
         QuickSortDoubleViaIndex(rRand, iSortOrder, 1, iLineCount)
         Dim srOut As StreamWriter
-        Dim iCurRating(iMaxRating) As Integer
+        Dim iCurRating(iDistinctRatings) As Integer
         For i As Integer = 1 To iLineCount
             Dim iRating As Integer = iLineRating(iSortOrder(i))
             ' Lines are taken in random order until each rating reaches iMinRatingCount, so every
@@ -163,7 +163,7 @@ Partial Public Class frmSentiStrengthMain
         Dim ToReadIn As New StreamReader(sFileName)
         Dim fwTrainOut(iFoldsCount) As StreamWriter
         Dim fwEvalOut(iFoldsCount) As StreamWriter
-        Dim sFileIn1 As String
+        Dim sTrainFile As String
         If bFileHasHeaderLine Then
             sLine(0) = ToReadIn.ReadLine
         End If
@@ -193,11 +193,11 @@ Partial Public Class frmSentiStrengthMain
             Case 4
                 sSentimentTypeSuffix = " trinary"
         End Select
-        Dim sFileApp1, sFileApp3 As String
+        Dim sOtherFile, sEvalFile As String
         ' OtherEval tests every fold model on one other .txt file from the same folder. If none
         ' exists, the FILE2 placeholder is used, as in RenameEval, to be edited later.
-        sFileApp1 = s_GetNameOfAnotherFileInSameFolder(sFileName)
-        If sFileApp1 = "" Then sFileApp1 = "FILE2"
+        sOtherFile = s_GetNameOfAnotherFileInSameFolder(sFileName)
+        If sOtherFile = "" Then sOtherFile = "FILE2"
         Dim sRenameFile As String = "FILE2"
 
         ' Each batch gets one command per fold per replication: 30 replications of 10 folds give
@@ -217,25 +217,25 @@ Partial Public Class frmSentiStrengthMain
             Next i
 
             For i As Integer = 1 To iFoldsCount
-                sFileIn1 = sOutputFiles & iRep & "train" & i & ".txt"
-                fwTrainOut(i) = New StreamWriter(sFileIn1)
+                sTrainFile = sOutputFiles & iRep & "train" & i & ".txt"
+                fwTrainOut(i) = New StreamWriter(sTrainFile)
 
                 ' The writer was already opened with the backslash path; only the command text
                 ' uses forward slashes.
-                sFileIn1 = sFileIn1.Replace("\", "/")
-                sFileApp3 = sOutputFiles & iRep & "eval" & i & ".txt"
-                fwEvalOut(i) = New StreamWriter(sFileApp3)
-                sFileApp3 = sFileApp3.Replace("\", "/")
+                sTrainFile = sTrainFile.Replace("\", "/")
+                sEvalFile = sOutputFiles & iRep & "eval" & i & ".txt"
+                fwEvalOut(i) = New StreamWriter(sEvalFile)
+                sEvalFile = sEvalFile.Replace("\", "/")
 
                 ' The ML batch writes this table and the self, other and rename batches read it,
                 ' so ML.bat must finish first. Example name: prefix &
                 ' "3train7OptimisedSentimentLookupTable.txt".
-                Dim sOptimisedSentimentTable As String = s_ChopFileNameExtension(sFileIn1) & "OptimisedSentimentLookupTable.txt"
-                srProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sFileIn1 & """")
+                Dim sOptimisedSentimentTable As String = s_ChopFileNameExtension(sTrainFile) & "OptimisedSentimentLookupTable.txt"
+                srProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sTrainFile & """")
                 ' All folds and replications share one StatsSelf.txt; the other and rename batches
                 ' both share StatsFILE2.txt.
-                srProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sFileApp3 & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
-                srProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sFileApp1 & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
+                srProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sEvalFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
+                srProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sOtherFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
                 srProvisionalRenameEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sRenameFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
             Next i
             If bFileHasHeaderLine Then
