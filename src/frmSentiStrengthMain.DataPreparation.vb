@@ -79,12 +79,12 @@ Partial Public Class frmSentiStrengthMain
             End Try
         End If
 
-        Dim iFilterlength As Integer
-        iFilterlength = sFilterText.IndexOf("|")
+        Dim iFilterLength As Integer
+        iFilterLength = sFilterText.IndexOf("|")
         Dim sShortFilter As String
         ' Short form for the output name: "United Kingdom|Great Britain|..." gives "United
         ' Kingdom-etc.".
-        If iFilterlength >= 0 Then sShortFilter = sFilterText.Substring(0, iFilterlength) & "-etc." Else sShortFilter = sFilterText
+        If iFilterLength >= 0 Then sShortFilter = sFilterText.Substring(0, iFilterLength) & "-etc." Else sShortFilter = sFilterText
 
         Do
             ' The worker only adds to these counts, so they start at zero for each file and the
@@ -185,7 +185,7 @@ Partial Public Class frmSentiStrengthMain
 
         Dim iSplitCatVal As Integer
         Dim iCategories As Integer
-        Dim iChoice As Integer
+        Dim iInferredGender As Integer
 
         Dim bLineOK As Boolean
         Dim bGenderCheckOK As Boolean
@@ -253,9 +253,9 @@ Partial Public Class frmSentiStrengthMain
                 ' A line is kept when the inferred gender equals the choice. Otherwise MALE or
                 ' FEMALE are kept only for BOTHGENDERS and UNKNOWNGENDER is always dropped.
                 If bLineOK AndAlso iUserNameCol >= 0 AndAlso iGenderChoice <> IGNOREGENDER Then
-                    iChoice = i_InferGenderFromNames("", "", sLines(iUserNameCol))
-                    If iChoice <> iGenderChoice Then
-                        Select Case iChoice
+                    iInferredGender = i_InferGenderFromNames("", "", sLines(iUserNameCol))
+                    If iInferredGender <> iGenderChoice Then
+                        Select Case iInferredGender
                             Case MALE
                                 If iGenderChoice <> BOTHGENDERS Then bLineOK = False
                             Case FEMALE
@@ -407,24 +407,24 @@ Partial Public Class frmSentiStrengthMain
             Application.DoEvents()
             QuickSortStrings(sFemaleNames, 1, iFemaleNames, 0)
         End If
-        Dim iSpaceOrUnderscorePosition As Integer
+        Dim iSpacePosition As Integer
 
-        iSpaceOrUnderscorePosition = sUserName.IndexOf(" ")
+        iSpacePosition = sUserName.IndexOf(" ")
         ' A leading space is trimmed before looking again: " Ann Lee" gives "Ann Lee" and a space
         ' at index 3.
-        If iSpaceOrUnderscorePosition = 0 Then sUserName = sUserName.Trim : iSpaceOrUnderscorePosition = sUserName.IndexOf(" ")
+        If iSpacePosition = 0 Then sUserName = sUserName.Trim : iSpacePosition = sUserName.IndexOf(" ")
 
         Dim sFirstName As String
         Dim bNameOK As Boolean
-        If iSpaceOrUnderscorePosition < 0 Then
+        If iSpacePosition < 0 Then
             ' With no space, the name is cut at an underscore or at a capital: "AnnLee" and
             ' "ann_lee" both give "ann".
             sFirstName = s_ExtractFirstPartOfCamelCase(sUserName).ToLower
             bNameOK = True
         End If
 
-        If iSpaceOrUnderscorePosition > 0 Then
-            sFirstName = sUserName.Substring(0, iSpaceOrUnderscorePosition).ToLower
+        If iSpacePosition > 0 Then
+            sFirstName = sUserName.Substring(0, iSpacePosition).ToLower
             bNameOK = True
         End If
 
@@ -597,27 +597,27 @@ Partial Public Class frmSentiStrengthMain
         Next
         'next shuffle the indices of the lines in the main file so that they are in a randome order
         Dim iaIndex(iLines) As Integer
-        Dim iRandom(iLines) As Double
+        Dim fRandom(iLines) As Double
         Dim bUsed() As Boolean
         ReDim bUsed(iLines)
         For itemp = 1 To iLines
             ' Sorting random keys with the line numbers carried along gives the lines in a random
             ' order.
-            iRandom(itemp) = Rnd() : iaIndex(itemp) = itemp
+            fRandom(itemp) = Rnd() : iaIndex(itemp) = itemp
         Next
-        QuickSortDoubleViaIndex(iRandom, iaIndex, 1, iLines)
+        QuickSortDoubleViaIndex(fRandom, iaIndex, 1, iLines)
 
         'now read through the file storing the next xx ones in the random list
         Dim iUsed() As Integer
         ReDim iUsed(iTotalCategories)
 
-        Dim iLineIndex As Integer
+        Dim iLineCategory As Integer
         For itemp = 1 To iLines
-            iLineIndex = iaRating(iaIndex(itemp))
+            iLineCategory = iaRating(iaIndex(itemp))
             ' Keeps the first iMaxPerCategory lines of each rating in shuffled order: with 300,
             ' 120 and 80 lines and a cap of 80, 240 lines are kept.
-            If iUsed(iLineIndex) < iMaxPerCategory Then
-                iUsed(iLineIndex) = iUsed(iLineIndex) + 1
+            If iUsed(iLineCategory) < iMaxPerCategory Then
+                iUsed(iLineCategory) = iUsed(iLineCategory) + 1
                 bUsed(iaIndex(itemp)) = True
             Else
                 bUsed(iaIndex(itemp)) = False
