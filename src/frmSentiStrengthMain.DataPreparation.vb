@@ -625,8 +625,8 @@ Partial Public Class frmSentiStrengthMain
         Next
 
         'finally read through the file again and output the kosher ones
-        Dim srOut As System.IO.StreamWriter
-        srOut = New System.IO.StreamWriter(sOutputFile)
+        Dim swOut As System.IO.StreamWriter
+        swOut = New System.IO.StreamWriter(sOutputFile)
         Application.DoEvents()
 
         Me.Text = Me.Text & " writing..." : Application.DoEvents()
@@ -640,7 +640,7 @@ Partial Public Class frmSentiStrengthMain
                 iLines = iLines + 1
                 ' Lines are written in their input order; only the choice of lines is random.
                 If bUsed(iLines) Then
-                    srOut.WriteLine(sLine)
+                    swOut.WriteLine(sLine)
                     iLinesSaved = iLinesSaved + 1
                 End If
             End If
@@ -648,7 +648,7 @@ Partial Public Class frmSentiStrengthMain
         Loop
 
         srIn.Close()
-        srOut.Close()
+        swOut.Close()
 
     End Sub
 

@@ -179,11 +179,11 @@ Partial Public Class frmSentiStrengthMain
 
         'open file 2 and the output file, then read line by line filtering out file 1 lines
         Dim sr As New System.IO.StreamReader(sFileName2ToCopy)
-        Dim srFiltered As System.IO.StreamWriter = Nothing
+        Dim swFiltered As System.IO.StreamWriter = Nothing
         Dim sLine As String
         Dim nFilteredLinesCount As Integer
         Try
-            srFiltered = New System.IO.StreamWriter(sFilteredFileName)
+            swFiltered = New System.IO.StreamWriter(sFilteredFileName)
             sLine = sr.ReadLine
             Do Until sLine Is Nothing
                 ' Empty lines are never copied, whatever File 1 holds.
@@ -191,7 +191,7 @@ Partial Public Class frmSentiStrengthMain
                     ' A trie position below 1 means the line was not found in File 1, so only those
                     ' lines are written. Each copy of a repeated line in File 2 is written.
                     If i_GetTriePositionForString(sLine, sTermsInTrie, nCountInTrie, nFirstCharIndex, nLastPosUsedInTrie, False) < 1 Then
-                        srFiltered.WriteLine(sLine)
+                        swFiltered.WriteLine(sLine)
                         nFilteredLinesCount += 1
                     End If
                 End If
@@ -200,7 +200,7 @@ Partial Public Class frmSentiStrengthMain
         Finally
             ' Closed however the copy ends, so neither file is left open.
             sr.Close()
-            If Not srFiltered Is Nothing Then srFiltered.Close()
+            If Not swFiltered Is Nothing Then swFiltered.Close()
         End Try
         MsgBox(nFilteredLinesCount & " lines from " & sFileName2ToCopy & " but not " & sFileName1ToIgnore & " saved to " & sFilteredFileName)
     End Sub

@@ -77,7 +77,7 @@ Partial Public Class frmSentiStrengthMain
         Next i
         'generate random sort
         QuickSortDoubleViaIndex(rRand, iSortOrder, 1, iLineCount)
-        Dim srOut As StreamWriter
+        Dim swOut As StreamWriter
         Dim iCurRating(iDistinctRatings) As Integer
         For i As Integer = 1 To iLineCount
             Dim iRating As Integer = iLineRating(iSortOrder(i))
@@ -91,7 +91,7 @@ Partial Public Class frmSentiStrengthMain
                 bChosen(iSortOrder(i)) = False
             End If
         Next
-        srOut = New StreamWriter(sOutputFile)
+        swOut = New StreamWriter(sOutputFile)
         Application.DoEvents()
         Text &= " writing..."
         Application.DoEvents()
@@ -106,14 +106,14 @@ Partial Public Class frmSentiStrengthMain
             If iTabPos > 0 Then
                 iLineCount += 1
                 If bChosen(iLineCount) Then
-                    srOut.WriteLine(sLine)
+                    swOut.WriteLine(sLine)
                     iLinesSaved += 1
                 End If
             End If
             sLine = srIn.ReadLine
         End While
         srIn.Close()
-        srOut.Close()
+        swOut.Close()
     End Sub
 
     Private Sub mnuSplitPlainTextFileIntoKRandomNfolds_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSplitPlainTextFileIntoKRandomNfolds.Click
@@ -202,10 +202,10 @@ Partial Public Class frmSentiStrengthMain
 
         ' Each batch gets one command per fold per replication: 30 replications of 10 folds give
         ' 300 commands, plus the closing ECHO and Pause.
-        Dim srProvisionalML As New StreamWriter(s_ChopFileNameExtension(sFileName) & "ML.bat")
-        Dim srProvisionalSelfEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "SelfEval.bat")
-        Dim srProvisionalOtherEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "OtherEval.bat")
-        Dim srProvisionalRenameEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "RenameEval.bat")
+        Dim swProvisionalML As New StreamWriter(s_ChopFileNameExtension(sFileName) & "ML.bat")
+        Dim swProvisionalSelfEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "SelfEval.bat")
+        Dim swProvisionalOtherEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "OtherEval.bat")
+        Dim swProvisionalRenameEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "RenameEval.bat")
 
         For iRep As Integer = 1 To iReplications
             'generate random sort
@@ -231,12 +231,12 @@ Partial Public Class frmSentiStrengthMain
                 ' so ML.bat must finish first. Example name: prefix &
                 ' "3train7OptimisedSentimentLookupTable.txt".
                 Dim sOptimisedSentimentTable As String = s_ChopFileNameExtension(sTrainFile) & "OptimisedSentimentLookupTable.txt"
-                srProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sTrainFile & """")
+                swProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sTrainFile & """")
                 ' All folds and replications share one StatsSelf.txt; the other and rename batches
                 ' both share StatsFILE2.txt.
-                srProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sEvalFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
-                srProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sOtherFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
-                srProvisionalRenameEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sRenameFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
+                swProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sEvalFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
+                swProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sOtherFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
+                swProvisionalRenameEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sRenameFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
             Next i
             If bFileHasHeaderLine Then
                 For i As Integer = 1 To iFoldsCount
@@ -264,19 +264,19 @@ Partial Public Class frmSentiStrengthMain
                 fwEvalOut(i).Close()
             Next i
         Next
-        srProvisionalML.WriteLine("ECHO Machine learning finished")
-        srProvisionalSelfEval.WriteLine("ECHO Self evaluation finished")
-        srProvisionalOtherEval.WriteLine("ECHO Other file evaluation finished")
-        srProvisionalRenameEval.WriteLine("ECHO Renamed file evaluation finished")
+        swProvisionalML.WriteLine("ECHO Machine learning finished")
+        swProvisionalSelfEval.WriteLine("ECHO Self evaluation finished")
+        swProvisionalOtherEval.WriteLine("ECHO Other file evaluation finished")
+        swProvisionalRenameEval.WriteLine("ECHO Renamed file evaluation finished")
         ' Pause keeps the console window open after the last command.
-        srProvisionalML.WriteLine("Pause")
-        srProvisionalSelfEval.WriteLine("Pause")
-        srProvisionalOtherEval.WriteLine("Pause")
-        srProvisionalRenameEval.WriteLine("Pause")
-        srProvisionalML.Close()
-        srProvisionalSelfEval.Close()
-        srProvisionalOtherEval.Close()
-        srProvisionalRenameEval.Close()
+        swProvisionalML.WriteLine("Pause")
+        swProvisionalSelfEval.WriteLine("Pause")
+        swProvisionalOtherEval.WriteLine("Pause")
+        swProvisionalRenameEval.WriteLine("Pause")
+        swProvisionalML.Close()
+        swProvisionalSelfEval.Close()
+        swProvisionalOtherEval.Close()
+        swProvisionalRenameEval.Close()
     End Sub
 
     ''' <summary>
@@ -413,9 +413,9 @@ Partial Public Class frmSentiStrengthMain
             Application.DoEvents()
             ' Recorded before replacing, and overwritten each run, so the folder notes which file
             ' supplied its eval data.
-            Dim srOut As New StreamWriter(fbdFolderBrowser.SelectedPath & "\about.txt")
-            srOut.WriteLine("Replaced Eval files in folder " & vbCrLf & fbdFolderBrowser.SelectedPath & vbCrLf & "with feature data from" & vbCrLf & ofdOpenFile.FileName)
-            srOut.Close()
+            Dim swOut As New StreamWriter(fbdFolderBrowser.SelectedPath & "\about.txt")
+            swOut.WriteLine("Replaced Eval files in folder " & vbCrLf & fbdFolderBrowser.SelectedPath & vbCrLf & "with feature data from" & vbCrLf & ofdOpenFile.FileName)
+            swOut.Close()
             Call ReplaceEvalFilesWithOtherFile(ofdOpenFile.FileName, fbdFolderBrowser.SelectedPath, Me)
             Me.Cursor = Cursors.Default
             Text = Application.ProductName
