@@ -197,7 +197,7 @@ Partial Public Class frmSentiStrengthMain
         isr = New System.IO.StreamReader(sInputFile)
         Dim isw As System.IO.StreamWriter
         isw = New System.IO.StreamWriter(sOutputFile)
-        Dim iswCat(100) As System.IO.StreamWriter 'allows up to 100 different catgories
+        Dim iswCat(MAXCATEGORIES) As System.IO.StreamWriter 'allows up to 100 different catgories
 
         'Simple hashing with no checking of failure but this would show up anyway as an inccorect number of lines in the files
 

@@ -268,7 +268,7 @@ Partial Public Class frmSentiStrengthMain
             sAggResults = sAggResults & s_ChopFileNameExtension(sName) & vbNewLine & s_CountNumbersInEachCategory(sFileNames(i)).Replace(vbNewLine, "; ") & vbNewLine
         Next
 
-        MsgBox(sAggResults.Trim, 0, s_GetPathOfFile(sFileNames(0)))
+        MsgBox(sAggResults.Trim, MsgBoxStyle.OkOnly, s_GetPathOfFile(sFileNames(0)))
 
     End Sub
 

@@ -25,7 +25,7 @@ Partial Public Class frmSentiStrengthMain
         ChooseFeatureSelectionMethod(iFeatureSelectionMethod, sFileName)
 
         ' 0 means no method was chosen, so nothing is asked or written.
-        If iFeatureSelectionMethod = 0 Then Exit Sub
+        If iFeatureSelectionMethod = FEATURE_SELECTION_NONE Then Exit Sub
 
         ofdOpenFile.DefaultExt = "arff"
         ofdOpenFile.Filter = "arff (*.arff)|*.arff"

@@ -184,13 +184,13 @@ Partial Public Class frmSentiStrengthMain
         ' Any other type leaves the suffix Nothing, which concatenates as empty, so it runs like
         ' dual.
         Select Case iSentimentAnalysisType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 sSentimentTypeSuffix = ""
-            Case 2
+            Case CLASSIFY_SCALE
                 sSentimentTypeSuffix = " scale"
-            Case 3
+            Case CLASSIFY_BINARY
                 sSentimentTypeSuffix = " binary"
-            Case 4
+            Case CLASSIFY_TRINARY
                 sSentimentTypeSuffix = " trinary"
         End Select
         Dim sOtherFile, sEvalFile As String
@@ -485,7 +485,7 @@ Partial Public Class frmSentiStrengthMain
             Dim sPreviousText As String = Me.Text
             Me.Text = "Selecting top features with correlation..."
 
-            Call MakeArffWithTopNFeatures(sInputFile, iFeatures, 2, sOutputFile, "", "", Me)
+            Call MakeArffWithTopNFeatures(sInputFile, iFeatures, FEATURE_SELECTION_CORRELATION, sOutputFile, "", "", Me)
             Me.Cursor = Cursors.Default
             Me.Text = sPreviousText
             Beep()
