@@ -70,7 +70,7 @@ Partial Public Class frmSentiStrengthMain
         Dim sFileName, sOutputFileName, sFileNames() As String
         Dim nSampleSize As Integer = 200
         Dim nEntries As Integer
-        Dim sResultMessages As String
+        Dim sRatings As String
         Dim sRatingCounts As String
 
         Try
@@ -122,15 +122,15 @@ Partial Public Class frmSentiStrengthMain
                 System.Windows.Forms.Application.DoEvents()
                 ' These are reset for each file, so the final message reports only the last file.
                 nEntries = 0
-                sResultMessages = ""
-                MakeEqualSampleRandomSubset(sFileNames(i), sOutputFileName, nSampleSize, nEntries, sResultMessages)
+                sRatings = ""
+                MakeEqualSampleRandomSubset(sFileNames(i), sOutputFileName, nSampleSize, nEntries, sRatings)
                 Me.Text = System.Windows.Forms.Application.ProductName
                 Me.Cursor = Cursors.Default
             Next i
 
             ' Yes lets another folder be picked. The dialog keeps the last path and the size is
             ' offered again.
-            If MsgBox("Finished! " & nSampleSize & " lines per rating, a total of " & nEntries & " saved from last file to " & vbNewLine & sOutputFileName & vbNewLine & sResultMessages & vbNewLine & "Process another folder?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+            If MsgBox("Finished! " & nSampleSize & " lines per rating, a total of " & nEntries & " saved from last file to " & vbNewLine & sOutputFileName & vbNewLine & sRatings & vbNewLine & "Process another folder?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
                 Exit While
             End If
         End While
