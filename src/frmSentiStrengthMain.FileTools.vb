@@ -70,7 +70,7 @@ Partial Public Class frmSentiStrengthMain
         Dim sFileName, sOutputFileName, sFileNames() As String
         Dim nSampleSize As Integer = 200
         Dim nEntries As Integer
-        Dim sResultMessages As String
+        Dim sRatings As String
         Dim sRatingCounts As String
 
         Try
@@ -122,15 +122,15 @@ Partial Public Class frmSentiStrengthMain
                 System.Windows.Forms.Application.DoEvents()
                 ' These are reset for each file, so the final message reports only the last file.
                 nEntries = 0
-                sResultMessages = ""
-                MakeEqualSampleRandomSubset(sFileNames(i), sOutputFileName, nSampleSize, nEntries, sResultMessages)
-                Me.Text = (System.Windows.Forms.Application.ProductName)
+                sRatings = ""
+                MakeEqualSampleRandomSubset(sFileNames(i), sOutputFileName, nSampleSize, nEntries, sRatings)
+                Me.Text = System.Windows.Forms.Application.ProductName
                 Me.Cursor = Cursors.Default
             Next i
 
             ' Yes lets another folder be picked. The dialog keeps the last path and the size is
             ' offered again.
-            If MsgBox("Finished! " & nSampleSize & " lines per rating, a total of " & nEntries & " saved from last file to " & vbNewLine & sOutputFileName & vbNewLine & sResultMessages & vbNewLine & "Process another folder?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+            If MsgBox("Finished! " & nSampleSize & " lines per rating, a total of " & nEntries & " saved from last file to " & vbNewLine & sOutputFileName & vbNewLine & sRatings & vbNewLine & "Process another folder?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
                 Exit While
             End If
         End While
@@ -160,7 +160,7 @@ Partial Public Class frmSentiStrengthMain
             Me.Text = "Working..."
             Me.Cursor = Cursors.WaitCursor
             MakeCopyOfFile2IgnoringFile1(sFileName1ToIgnore, sFileName2ToCopy, sFilteredFileName)
-            Me.Text = (System.Windows.Forms.Application.ProductName)
+            Me.Text = System.Windows.Forms.Application.ProductName
             Me.Cursor = Cursors.Arrow
 
         End While
@@ -179,11 +179,11 @@ Partial Public Class frmSentiStrengthMain
 
         'open file 2 and the output file, then read line by line filtering out file 1 lines
         Dim sr As New System.IO.StreamReader(sFileName2ToCopy)
-        Dim srFiltered As System.IO.StreamWriter = Nothing
+        Dim swFiltered As System.IO.StreamWriter = Nothing
         Dim sLine As String
         Dim nFilteredLinesCount As Integer
         Try
-            srFiltered = New System.IO.StreamWriter(sFilteredFileName)
+            swFiltered = New System.IO.StreamWriter(sFilteredFileName)
             sLine = sr.ReadLine
             Do Until sLine Is Nothing
                 ' Empty lines are never copied, whatever File 1 holds.
@@ -191,7 +191,7 @@ Partial Public Class frmSentiStrengthMain
                     ' A trie position below 1 means the line was not found in File 1, so only those
                     ' lines are written. Each copy of a repeated line in File 2 is written.
                     If i_GetTriePositionForString(sLine, sTermsInTrie, nCountInTrie, nFirstCharIndex, nLastPosUsedInTrie, False) < 1 Then
-                        srFiltered.WriteLine(sLine)
+                        swFiltered.WriteLine(sLine)
                         nFilteredLinesCount += 1
                     End If
                 End If
@@ -200,7 +200,7 @@ Partial Public Class frmSentiStrengthMain
         Finally
             ' Closed however the copy ends, so neither file is left open.
             sr.Close()
-            If Not srFiltered Is Nothing Then srFiltered.Close()
+            If Not swFiltered Is Nothing Then swFiltered.Close()
         End Try
         MsgBox(nFilteredLinesCount & " lines from " & sFileName2ToCopy & " but not " & sFileName1ToIgnore & " saved to " & sFilteredFileName)
     End Sub
@@ -268,7 +268,7 @@ Partial Public Class frmSentiStrengthMain
             sAggResults = sAggResults & s_ChopFileNameExtension(sName) & vbNewLine & s_CountNumbersInEachCategory(sFileNames(i)).Replace(vbNewLine, "; ") & vbNewLine
         Next
 
-        MsgBox(sAggResults.Trim, 0, s_GetPathOfFile(sFileNames(0)))
+        MsgBox(sAggResults.Trim, MsgBoxStyle.OkOnly, s_GetPathOfFile(sFileNames(0)))
 
     End Sub
 
@@ -281,7 +281,7 @@ Partial Public Class frmSentiStrengthMain
         System.Windows.Forms.Application.DoEvents()
         RenameAndCopyResultsFilesToResultsFolderAllSubfolders(fbdFolderBrowser.SelectedPath)
         Me.Cursor = Cursors.Default
-        Me.Text = (System.Windows.Forms.Application.ProductName)
+        Me.Text = System.Windows.Forms.Application.ProductName
         MsgBox("Finished RenameAndCopyResults for " & fbdFolderBrowser.SelectedPath)
     End Sub
     Public Sub RenameAndCopyResultsFilesToResultsFolderAllSubfolders(ByRef sMainFolder As String)
@@ -311,10 +311,9 @@ Partial Public Class frmSentiStrengthMain
             ' the folder name prefixed again.
             If ((sOriginalName.IndexOf("all_results.txt") >= 0) OrElse (sOriginalName.IndexOf("results_summary.txt") >= 0) OrElse (sOriginalName.IndexOf("about.txt") >= 0)) Then
 
-                Dim sTempName As String = s_GetFileNameOfFile(sDataFolder)
                 ' For example, "all_results.txt" in subfolder "run1" becomes "run1
                 ' all_results.txt" in place, and is then copied under that name.
-                Dim sNewName As String = sDataFolder & "\" & sTempName & " " & sOriginalName
+                Dim sNewName As String = sDataFolder & "\" & s_GetFileNameOfFile(sDataFolder) & " " & sOriginalName
                 System.IO.File.Move(sFiles(i), sNewName)
                 System.Windows.Forms.Application.DoEvents()
                 Dim sCopyName As String = sResultsFolder & "\" & s_GetFileNameOfFile(sNewName)

@@ -23,7 +23,7 @@ Partial Public Class frmSentiStrengthMain
         Dim iRatingValues(iMaxRatings) As Integer
         Dim iRatingCounts(iMaxRatings) As Integer
 
-        Dim iMaxRating As Integer
+        Dim iDistinctRatings As Integer
         Dim iLineCount As Integer
         Dim sLine As String
         Dim srIn As New StreamReader(sInputFile)
@@ -36,7 +36,7 @@ Partial Public Class frmSentiStrengthMain
                 Dim iRating As Integer = Val(sLine.Substring(0, iTabPos))
                 iLineCount += 1
                 Dim bFound As Boolean = False
-                For i As Integer = 1 To iMaxRating
+                For i As Integer = 1 To iDistinctRatings
                     If iRating = iRatingValues(i) Then
                         iLineRating(iLineCount) = i
                         iRatingCounts(i) += 1
@@ -47,10 +47,10 @@ Partial Public Class frmSentiStrengthMain
                 ' Ratings get indexes 1, 2, 3... in order of first appearance, and sRatings lists
                 ' them in that order.
                 If Not bFound Then
-                    iMaxRating += 1
-                    iLineRating(iLineCount) = iMaxRating
-                    iRatingValues(iMaxRating) = iRating
-                    iRatingCounts(iMaxRating) += 1
+                    iDistinctRatings += 1
+                    iLineRating(iLineCount) = iDistinctRatings
+                    iRatingValues(iDistinctRatings) = iRating
+                    iRatingCounts(iDistinctRatings) += 1
                 End If
             End If
             sLine = srIn.ReadLine
@@ -61,7 +61,7 @@ Partial Public Class frmSentiStrengthMain
         ' If no line had a rating, the minimum stays 0 and nothing is written.
         iMinRatingCount = iRatingCounts(1)
         sRatings = iRatingValues(1)
-        For i As Integer = 2 To iMaxRating
+        For i As Integer = 2 To iDistinctRatings
             sRatings &= ", " & iRatingValues(i)
             If iMinRatingCount >= iRatingCounts(i) Then iMinRatingCount = iRatingCounts(i)
         Next
@@ -77,8 +77,8 @@ Partial Public Class frmSentiStrengthMain
         Next i
         'generate random sort
         QuickSortDoubleViaIndex(rRand, iSortOrder, 1, iLineCount)
-        Dim srOut As StreamWriter
-        Dim iCurRating(iMaxRating) As Integer
+        Dim swOut As StreamWriter
+        Dim iCurRating(iDistinctRatings) As Integer
         For i As Integer = 1 To iLineCount
             Dim iRating As Integer = iLineRating(iSortOrder(i))
             ' Lines are taken in random order until each rating reaches iMinRatingCount, so every
@@ -91,7 +91,7 @@ Partial Public Class frmSentiStrengthMain
                 bChosen(iSortOrder(i)) = False
             End If
         Next
-        srOut = New StreamWriter(sOutputFile)
+        swOut = New StreamWriter(sOutputFile)
         Application.DoEvents()
         Text &= " writing..."
         Application.DoEvents()
@@ -106,14 +106,14 @@ Partial Public Class frmSentiStrengthMain
             If iTabPos > 0 Then
                 iLineCount += 1
                 If bChosen(iLineCount) Then
-                    srOut.WriteLine(sLine)
+                    swOut.WriteLine(sLine)
                     iLinesSaved += 1
                 End If
             End If
             sLine = srIn.ReadLine
         End While
         srIn.Close()
-        srOut.Close()
+        swOut.Close()
     End Sub
 
     Private Sub mnuSplitPlainTextFileIntoKRandomNfolds_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSplitPlainTextFileIntoKRandomNfolds.Click
@@ -156,16 +156,14 @@ Partial Public Class frmSentiStrengthMain
         Dim rRand(iLines + 1) As Double
         Dim iUseOrder(iLines + 1) As Integer
         Application.DoEvents()
-        Dim sOutputFiles, sInputFile As String
+        Dim sOutputFiles As String
         ' Fold files are named prefix & rep & "train" & fold & ".txt", for example
         ' "..._3train7.txt" for replication 3, fold 7.
         sOutputFiles = s_ChopFileNameExtension(sFileName) & "_"
-        sInputFile = s_GetFileNameOfFile(sFileName)
-        Dim sShortFile1 As String = s_ChopFileNameExtension(sInputFile)
         Dim ToReadIn As New StreamReader(sFileName)
         Dim fwTrainOut(iFoldsCount) As StreamWriter
         Dim fwEvalOut(iFoldsCount) As StreamWriter
-        Dim sFileIn1 As String
+        Dim sTrainFile As String
         If bFileHasHeaderLine Then
             sLine(0) = ToReadIn.ReadLine
         End If
@@ -186,28 +184,28 @@ Partial Public Class frmSentiStrengthMain
         ' Any other type leaves the suffix Nothing, which concatenates as empty, so it runs like
         ' dual.
         Select Case iSentimentAnalysisType
-            Case 1
+            Case CLASSIFY_POS_NEG
                 sSentimentTypeSuffix = ""
-            Case 2
+            Case CLASSIFY_SCALE
                 sSentimentTypeSuffix = " scale"
-            Case 3
+            Case CLASSIFY_BINARY
                 sSentimentTypeSuffix = " binary"
-            Case 4
+            Case CLASSIFY_TRINARY
                 sSentimentTypeSuffix = " trinary"
         End Select
-        Dim sFileApp1, sFileApp3 As String
+        Dim sOtherFile, sEvalFile As String
         ' OtherEval tests every fold model on one other .txt file from the same folder. If none
         ' exists, the FILE2 placeholder is used, as in RenameEval, to be edited later.
-        sFileApp1 = s_GetNameOfAnotherFileInSameFolder(sFileName)
-        If sFileApp1 = "" Then sFileApp1 = "FILE2"
+        sOtherFile = s_GetNameOfAnotherFileInSameFolder(sFileName)
+        If sOtherFile = "" Then sOtherFile = "FILE2"
         Dim sRenameFile As String = "FILE2"
 
         ' Each batch gets one command per fold per replication: 30 replications of 10 folds give
         ' 300 commands, plus the closing ECHO and Pause.
-        Dim srProvisionalML As New StreamWriter(s_ChopFileNameExtension(sFileName) & "ML.bat")
-        Dim srProvisionalSelfEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "SelfEval.bat")
-        Dim srProvisionalOtherEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "OtherEval.bat")
-        Dim srProvisionalRenameEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "RenameEval.bat")
+        Dim swProvisionalML As New StreamWriter(s_ChopFileNameExtension(sFileName) & "ML.bat")
+        Dim swProvisionalSelfEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "SelfEval.bat")
+        Dim swProvisionalOtherEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "OtherEval.bat")
+        Dim swProvisionalRenameEval As New StreamWriter(s_ChopFileNameExtension(sFileName) & "RenameEval.bat")
 
         For iRep As Integer = 1 To iReplications
             'generate random sort
@@ -219,26 +217,26 @@ Partial Public Class frmSentiStrengthMain
             Next i
 
             For i As Integer = 1 To iFoldsCount
-                sFileIn1 = sOutputFiles & iRep & "train" & i & ".txt"
-                fwTrainOut(i) = New StreamWriter(sFileIn1)
+                sTrainFile = sOutputFiles & iRep & "train" & i & ".txt"
+                fwTrainOut(i) = New StreamWriter(sTrainFile)
 
                 ' The writer was already opened with the backslash path; only the command text
                 ' uses forward slashes.
-                sFileIn1 = sFileIn1.Replace("\", "/")
-                sFileApp3 = sOutputFiles & iRep & "eval" & i & ".txt"
-                fwEvalOut(i) = New StreamWriter(sFileApp3)
-                sFileApp3 = sFileApp3.Replace("\", "/")
+                sTrainFile = sTrainFile.Replace("\", "/")
+                sEvalFile = sOutputFiles & iRep & "eval" & i & ".txt"
+                fwEvalOut(i) = New StreamWriter(sEvalFile)
+                sEvalFile = sEvalFile.Replace("\", "/")
 
                 ' The ML batch writes this table and the self, other and rename batches read it,
                 ' so ML.bat must finish first. Example name: prefix &
                 ' "3train7OptimisedSentimentLookupTable.txt".
-                Dim sOptimisedSentimentTable As String = s_ChopFileNameExtension(sFileIn1) & "OptimisedSentimentLookupTable.txt"
-                srProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sFileIn1 & """")
+                Dim sOptimisedSentimentTable As String = s_ChopFileNameExtension(sTrainFile) & "OptimisedSentimentLookupTable.txt"
+                swProvisionalML.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " optimise """ & sOptimisedSentimentTable & """ input """ & sTrainFile & """")
                 ' All folds and replications share one StatsSelf.txt; the other and rename batches
                 ' both share StatsFILE2.txt.
-                srProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sFileApp3 & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
-                srProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sFileApp1 & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
-                srProvisionalRenameEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sRenameFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
+                swProvisionalSelfEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sEvalFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsSelf.txt""")
+                swProvisionalOtherEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sOtherFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
+                swProvisionalRenameEval.WriteLine("java -jar D:/downloads/SentiStrength.jar sentidata D:/SentiStrength_Data/TripAdvisor/ noheaderline" & sSentimentTypeSuffix & " input """ & sRenameFile & """ EmotionLookupTable """ & sOptimisedSentimentTable & """ statsfile """ & s_ChopFileNameExtension(sFileName).Replace("\", "/") & "StatsFILE2.txt""")
             Next i
             If bFileHasHeaderLine Then
                 For i As Integer = 1 To iFoldsCount
@@ -266,19 +264,19 @@ Partial Public Class frmSentiStrengthMain
                 fwEvalOut(i).Close()
             Next i
         Next
-        srProvisionalML.WriteLine("ECHO Machine learning finished")
-        srProvisionalSelfEval.WriteLine("ECHO Self evaluation finished")
-        srProvisionalOtherEval.WriteLine("ECHO Other file evaluation finished")
-        srProvisionalRenameEval.WriteLine("ECHO Renamed file evaluation finished")
+        swProvisionalML.WriteLine("ECHO Machine learning finished")
+        swProvisionalSelfEval.WriteLine("ECHO Self evaluation finished")
+        swProvisionalOtherEval.WriteLine("ECHO Other file evaluation finished")
+        swProvisionalRenameEval.WriteLine("ECHO Renamed file evaluation finished")
         ' Pause keeps the console window open after the last command.
-        srProvisionalML.WriteLine("Pause")
-        srProvisionalSelfEval.WriteLine("Pause")
-        srProvisionalOtherEval.WriteLine("Pause")
-        srProvisionalRenameEval.WriteLine("Pause")
-        srProvisionalML.Close()
-        srProvisionalSelfEval.Close()
-        srProvisionalOtherEval.Close()
-        srProvisionalRenameEval.Close()
+        swProvisionalML.WriteLine("Pause")
+        swProvisionalSelfEval.WriteLine("Pause")
+        swProvisionalOtherEval.WriteLine("Pause")
+        swProvisionalRenameEval.WriteLine("Pause")
+        swProvisionalML.Close()
+        swProvisionalSelfEval.Close()
+        swProvisionalOtherEval.Close()
+        swProvisionalRenameEval.Close()
     End Sub
 
     ''' <summary>
@@ -415,9 +413,9 @@ Partial Public Class frmSentiStrengthMain
             Application.DoEvents()
             ' Recorded before replacing, and overwritten each run, so the folder notes which file
             ' supplied its eval data.
-            Dim srOut As New StreamWriter(fbdFolderBrowser.SelectedPath & "\about.txt")
-            srOut.WriteLine("Replaced Eval files in folder " & vbCrLf & fbdFolderBrowser.SelectedPath & vbCrLf & "with feature data from" & vbCrLf & ofdOpenFile.FileName)
-            srOut.Close()
+            Dim swOut As New StreamWriter(fbdFolderBrowser.SelectedPath & "\about.txt")
+            swOut.WriteLine("Replaced Eval files in folder " & vbCrLf & fbdFolderBrowser.SelectedPath & vbCrLf & "with feature data from" & vbCrLf & ofdOpenFile.FileName)
+            swOut.Close()
             Call ReplaceEvalFilesWithOtherFile(ofdOpenFile.FileName, fbdFolderBrowser.SelectedPath, Me)
             Me.Cursor = Cursors.Default
             Text = Application.ProductName
@@ -487,7 +485,7 @@ Partial Public Class frmSentiStrengthMain
             Dim sPreviousText As String = Me.Text
             Me.Text = "Selecting top features with correlation..."
 
-            Call MakeArffWithTopNFeatures(sInputFile, iFeatures, 2, sOutputFile, "", "", Me)
+            Call MakeArffWithTopNFeatures(sInputFile, iFeatures, FEATURE_SELECTION_CORRELATION, sOutputFile, "", "", Me)
             Me.Cursor = Cursors.Default
             Me.Text = sPreviousText
             Beep()
