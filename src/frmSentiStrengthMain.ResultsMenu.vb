@@ -158,15 +158,15 @@ Partial Public Class frmSentiStrengthMain
     End Sub
 
     Private Sub mnuFindOptimalProbsForCategoryList_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFindOptimalProbsForCategoryList.Click
-        FindMidProbabilitysForCategoryProbabilityFile(False)
+        FindMidProbabilitiesForCategoryProbabilityFile(False)
     End Sub
 
     Private Sub mnuFindOptimalProbsForCategoryListPickCols_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFindOptimalProbsForCategoryListPickCols.Click
-        FindMidProbabilitysForCategoryProbabilityFile(True)
+        FindMidProbabilitiesForCategoryProbabilityFile(True)
     End Sub
 
     ' Writes the cut of each category to the file's name plus " categories.txt" and the classifications to " predictions.txt".
-    Private Sub FindMidProbabilitysForCategoryProbabilityFile(ByVal bPickCols As Boolean)
+    Private Sub FindMidProbabilitiesForCategoryProbabilityFile(ByVal bPickCols As Boolean)
         Dim fProbs() As Single = Nothing, iCats() As Integer = Nothing
         Dim iProbCol As Integer = 1, iCatCol As Integer = 2
         Dim iCount, iCorrect As Integer
