@@ -22,7 +22,7 @@ Partial Public Class frmSentiStrengthMain
         Dim iMinFeatures, iMaxFeatures, iNumberOfSets As Integer
         Dim iStep As Integer = 1
         Dim sFeatureSelectionMethod As String = ""
-        Dim sArffFileIn, sSVMlightFileIn, sFileBaseOut, sOutputFiles, sBatchCommandsFile, sOldTitle As String
+        Dim sArffFileIn, sSVMlightFileIn, sFileBaseOut, sOutputFolder, sBatchCommandsFile, sOldTitle As String
         Dim swBatchCommandsAll, swBatchCommandsSmoBayes As IO.StreamWriter
 
         If bFeatureSelection Then
@@ -35,9 +35,9 @@ Partial Public Class frmSentiStrengthMain
         ofdOpenFile.Title = "Select Arff file"
         If ofdOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             sArffFileIn = ofdOpenFile.FileName
-            sOutputFiles = s_ChopFileNameExtension(sArffFileIn) & " 10fold" & sFeatureSelectionMethod
-            IO.Directory.CreateDirectory(sOutputFiles)
-            sFileBaseOut = sOutputFiles & "\" & IO.Path.GetFileName(sArffFileIn)
+            sOutputFolder = s_ChopFileNameExtension(sArffFileIn) & " 10fold" & sFeatureSelectionMethod
+            IO.Directory.CreateDirectory(sOutputFolder)
+            sFileBaseOut = sOutputFolder & "\" & IO.Path.GetFileName(sArffFileIn)
             sBatchCommandsFile = s_ChopFileNameExtension(sFileBaseOut) & ".bat"
 
             If bFeatureSelection Then
@@ -51,7 +51,7 @@ Partial Public Class frmSentiStrengthMain
                 If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & Application.StartupPath & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
             Else
                 ' The batch names the ARFF files without their folder, so it runs in that folder.
-                If MsgBox("Run WekaMachineLearning on all the files created now? WekaMachineLearning must be in the folder of the files " & vbCrLf & sOutputFiles & vbCrLf & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
+                If MsgBox("Run WekaMachineLearning on all the files created now? WekaMachineLearning must be in the folder of the files " & vbCrLf & sOutputFolder & vbCrLf & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
             End If
             sbpTask.Text = "X valid"
             sbpFile.Text = IO.Path.GetFileName(sArffFileIn)
@@ -84,9 +84,9 @@ Partial Public Class frmSentiStrengthMain
                     Me.Text = "Wating - please do not close until batch file finished ...  " & sBatchCommandsFile
                     Application.DoEvents()
                     Process.Start(sBatchCommandsFile).WaitForExit()
-                    SummariseCrossValidationPairsResultsSVMLight(sOutputFiles, sOutputFiles & " results.txt")
+                    SummariseCrossValidationPairsResultsSVMLight(sOutputFolder, sOutputFolder & " results.txt")
                 Else
-                    Process.Start(New ProcessStartInfo(sBatchCommandsFile) With {.WorkingDirectory = sOutputFiles})
+                    Process.Start(New ProcessStartInfo(sBatchCommandsFile) With {.WorkingDirectory = sOutputFolder})
                 End If
             End If
             Me.Cursor = Cursors.Default
