@@ -55,10 +55,10 @@ Partial Module DataMining
             swArffFileEvalOut(i) = New StreamWriter(sArffFileEvalOut)
             sFileNameEval = s_GetFileNameOfFile(sArffFileEvalOut)
             If swBatchCommandsAll IsNot Nothing Then
-                swBatchCommandsAll.WriteLine(sgWkaMachineLearningCommand & "pre arffTrain """ & sFileNameTrain & """ arffEval """ & sFileNameEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
+                swBatchCommandsAll.WriteLine(sgWekaMachineLearningCommand & "pre arffTrain """ & sFileNameTrain & """ arffEval """ & sFileNameEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
             End If
             If swBatchCommandsSmoBayes IsNot Nothing Then
-                swBatchCommandsSmoBayes.WriteLine(sgWkaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sFileNameTrain & """ arffEval """ & sFileNameEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
+                swBatchCommandsSmoBayes.WriteLine(sgWekaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sFileNameTrain & """ arffEval """ & sFileNameEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
             End If
         Next
 
@@ -188,7 +188,7 @@ Partial Module DataMining
                 System.IO.File.Delete(sArffFileEval)
             Else
                 ' Unlike the split routine, these command lines carry full paths.
-                swBatchCommands.WriteLine(sgWkaMachineLearningCommand & "pre arffTrain """ & sArffFileTrain & """ arffEval """ & sArffFileEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
+                swBatchCommands.WriteLine(sgWekaMachineLearningCommand & "pre arffTrain """ & sArffFileTrain & """ arffEval """ & sArffFileEval & """ results ""all_results.txt"" summary ""results_summary.txt""")
             End If
         Next i
     End Sub

@@ -408,10 +408,10 @@ Partial Module DataMining
             sOutFileOnly = s_GetFileNameOfFile(sEvalX1File)
 
             ' The batch lines hold bare file names, so the batch must be run from the folder that
-            ' holds the ARFF files. sgWkaMachineLearningCommand needs a trailing space before
+            ' holds the ARFF files. sgWekaMachineLearningCommand needs a trailing space before
             ' "pre".
-            If Not swBatchCommandsAll Is Nothing Then swBatchCommandsAll.WriteLine(sgWkaMachineLearningCommand & "pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
-            If Not swBatchCommandsSmoBayes Is Nothing Then swBatchCommandsSmoBayes.WriteLine(sgWkaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
+            If Not swBatchCommandsAll Is Nothing Then swBatchCommandsAll.WriteLine(sgWekaMachineLearningCommand & "pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
+            If Not swBatchCommandsSmoBayes Is Nothing Then swBatchCommandsSmoBayes.WriteLine(sgWekaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
 
             'choose the rows used for eval (x2)
             For iRowX = 1 To iDataCountAll
@@ -508,8 +508,8 @@ Partial Module DataMining
                 Dim sOutFileOnly As String
                 sOutFileOnly = s_GetFileNameOfFile(sEvalX1File)
 
-                If Not swBatchCommandsAll Is Nothing Then swBatchCommandsAll.WriteLine(sgWkaMachineLearningCommand & "pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
-                If Not swBatchCommandsSmoBayes Is Nothing Then swBatchCommandsSmoBayes.WriteLine(sgWkaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
+                If Not swBatchCommandsAll Is Nothing Then swBatchCommandsAll.WriteLine(sgWekaMachineLearningCommand & "pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
+                If Not swBatchCommandsSmoBayes Is Nothing Then swBatchCommandsSmoBayes.WriteLine(sgWekaMachineLearningCommand & "classifier smo,bayes pre arffTrain """ & sInFileOnly & """ arffEval """ & sOutFileOnly & """ results ""all_results.txt"" summary ""results_summary.txt""")
 
                 If iTextsToSelectEachTime > 0 Then
                     Dim iStart, iMid, iEnd As Integer

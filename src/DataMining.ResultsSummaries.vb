@@ -318,7 +318,7 @@ Partial Module DataMining
                     fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
                     iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
                     iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
-                    ' Column order must match the Case 1 headings, which include Polarity.
+                    ' Column order must match the CLASSIFY_POS_NEG headings, which include Polarity.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & sPosNeg & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
             End If
@@ -346,7 +346,7 @@ Partial Module DataMining
                     fMeanAbsoluteDeviation = f_MeanAbsoluteDeviation(iCorrectClasses, iPredictedClasses, iEntries)
                     iCorrect = i_Correct(iCorrectClasses, iPredictedClasses, iEntries)
                     iWithin1 = i_Within1(iCorrectClasses, iPredictedClasses, iEntries)
-                    ' Column order must match the Case 2 headings, which have no Polarity column.
+                    ' Column order must match the CLASSIFY_SCALE headings, which have no Polarity column.
                     swOutput.WriteLine(Format(fCorrelation, "0.0000") & vbTab & Format(fMeanAbsoluteDeviation, "0.0000") & vbTab & Format(iCorrect / iEntries, "0.0000") & vbTab & Format(iWithin1 / iEntries, "0.0000") & vbTab & Format(fAbsMeanPercentError, "0.0000") & vbTab & sAlgorithm & vbTab & iFeatures & vbTab & sInputResults & vbTab & sResultsFile)
                 End If
             End If

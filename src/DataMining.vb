@@ -10,7 +10,7 @@ Partial Module DataMining
     Public Const CLASSIFY_TRINARY As Integer = 4
     Public Const CLASSIFY_TRIPADVISOR As Integer = 5
 
-    Public sgWkaMachineLearningCommand As String = "java -jar -Xmx4096m WekaMachineLearning.jar "
+    Public sgWekaMachineLearningCommand As String = "java -jar -Xmx4096m WekaMachineLearning.jar "
     Public sgSVMLightLearnCommand As String = "svm_multiclass_learn -c 5000 -v 0 "
     Public sgSVMLightClassifyCommand As String = "svm_multiclass_classify "
 
@@ -469,7 +469,7 @@ Partial Module DataMining
     ''' <summary>
     ''' Writes the ARFF header, then each attribute's correlation with the class.
     ''' </summary>
-    Public Sub CorrelationBeweenFeaturesAndClass(ByVal sArffFile As String, ByVal sOutputTextFile As String)
+    Public Sub CorrelationBetweenFeaturesAndClass(ByVal sArffFile As String, ByVal sOutputTextFile As String)
         Dim fCOR() As Double
         Dim iAttributeCount As Integer
         Dim iData(,) As Integer

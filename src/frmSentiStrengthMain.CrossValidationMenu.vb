@@ -51,7 +51,7 @@ Partial Public Class frmSentiStrengthMain
                 If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & Application.StartupPath & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
             Else
                 ' The batch names the ARFF files without their folder, so it runs in that folder.
-                If MsgBox("Run WekaMachineLearning on all the files created now? WekaMachineLearning must be in the folder of the files " & vbCrLf & sOutputFolder & vbCrLf & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
+                If MsgBox("Run WekaMachineLearning on all the files created now? WekaMachineLearning must be in the folder of the files " & vbCrLf & sOutputFolder & vbCrLf & DataMining.sgWekaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunBatch = True
             End If
             sbpTask.Text = "X valid"
             sbpFile.Text = IO.Path.GetFileName(sArffFileIn)
@@ -141,7 +141,7 @@ Partial Public Class frmSentiStrengthMain
         ofdOpenFile.Filter = "Text (*.txt)|*.txt"
     End Sub
 
-    Private Sub mnuConvertArffBatchToSVMLigthBatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuConvertArffBatchToSVMLigthBatch.Click
+    Private Sub mnuConvertArffBatchToSVMLightBatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuConvertArffBatchToSVMLightBatch.Click
         Dim sBatchIn, sBatchOut, sFolder, sOldFolder, sOldTitle As String
         ofdOpenFile.DefaultExt = "bat"
         ofdOpenFile.Filter = "Batch (*.bat)|*.bat"

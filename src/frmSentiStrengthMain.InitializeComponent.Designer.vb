@@ -138,7 +138,7 @@ Partial Class frmSentiStrengthMain
         Me.MenuItem12 = New System.Windows.Forms.MenuItem
         Me.mnuConvertArffToSVMlight = New System.Windows.Forms.MenuItem
         Me.mnuConvertAllArffToSVMlight = New System.Windows.Forms.MenuItem
-        Me.mnuConvertArffBatchToSVMLigthBatch = New System.Windows.Forms.MenuItem
+        Me.mnuConvertArffBatchToSVMLightBatch = New System.Windows.Forms.MenuItem
         Me.MenuItem16 = New System.Windows.Forms.MenuItem
         Me.mnuSummariseCrossValidationPairsResults = New System.Windows.Forms.MenuItem
         Me.mnuSummariseCrossValidationPairsResultsTables = New System.Windows.Forms.MenuItem
@@ -706,7 +706,7 @@ Partial Class frmSentiStrengthMain
         'MenuItem11
         '
         Me.MenuItem11.Index = 5
-        Me.MenuItem11.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuExportForDataMining, Me.mnuExportTermsForDataMining, Me.mnuExportBigramsForDataMining, Me.mnuExportTrigramsForDataMining, Me.mnuExportAllAsArff, Me.MenuItem13, Me.mnuIncludeEmoticons, Me.mnuIncludeNonstandardPunctuation, Me.mnuIncludeCorrectedSpellings, Me.mnuExportArffAsBinary, Me.mnuExportARFFAsTrinary, Me.mnuExportARFFAsScale, Me.mnuExportARFFAsScaleTripAdvisor, Me.MenuItem35, Me.MenuItem38, Me.MenuItem10, Me.mnuCalculateInformationGainOfFeatures, Me.mnuCalculateCorrelationOfFeatures, Me.mnuSelectTopNFeatures, Me.mnuSelectTopNFeaturesCorrelation, Me.mnuRemoveSubsumedFeatures, Me.mnuCalculateChisqOfColNByColMCategories, Me.MenuItem14, Me.mnuAnalyseResults, Me.mnuConvertListToConfusionMatrix, Me.mnuAnalyseResultsAllFilesInFolder, Me.MenuItem15, Me.mnuConvertARFFintoCrossValidation, Me.mnuConvertARFFintoCrossValidationInformationGain, Me.mnuReplaceEvalFilesWithOtherFile, Me.mnuMakeCrossValidationForSubsumed, Me.MenuItem12, Me.mnuConvertArffToSVMlight, Me.mnuConvertAllArffToSVMlight, Me.mnuConvertArffBatchToSVMLigthBatch, Me.MenuItem16, Me.mnuSummariseCrossValidationPairsResults, Me.mnuSummariseCrossValidationPairsResultsTables, Me.mnuSummariseCrossValidationPairsResultsSVMLight, Me.MenuItem34, Me.mnuRenameAndCopyResultsFiles, Me.mnuSummariseMLAccuracyFromSummaryResults, Me.mnuSummariseMLAccuracyFromRawResults, Me.mnuSummariseMLAccuracyFromRawResultsAll, Me.mnuAverageSummariseMLAccuracyFromRawResultsAll, Me.mnuCalculate95ConfIntervalByMethod, Me.MenuItem19, Me.mnuCountWordsAndChars, Me.MenuItem23, Me.MenuItem33, Me.mnuCalculate95CIForColsInFile, Me.MenuItem37, Me.mnuSplitPlainTextFileIntoKRandomNfolds})
+        Me.MenuItem11.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuExportForDataMining, Me.mnuExportTermsForDataMining, Me.mnuExportBigramsForDataMining, Me.mnuExportTrigramsForDataMining, Me.mnuExportAllAsArff, Me.MenuItem13, Me.mnuIncludeEmoticons, Me.mnuIncludeNonstandardPunctuation, Me.mnuIncludeCorrectedSpellings, Me.mnuExportArffAsBinary, Me.mnuExportARFFAsTrinary, Me.mnuExportARFFAsScale, Me.mnuExportARFFAsScaleTripAdvisor, Me.MenuItem35, Me.MenuItem38, Me.MenuItem10, Me.mnuCalculateInformationGainOfFeatures, Me.mnuCalculateCorrelationOfFeatures, Me.mnuSelectTopNFeatures, Me.mnuSelectTopNFeaturesCorrelation, Me.mnuRemoveSubsumedFeatures, Me.mnuCalculateChisqOfColNByColMCategories, Me.MenuItem14, Me.mnuAnalyseResults, Me.mnuConvertListToConfusionMatrix, Me.mnuAnalyseResultsAllFilesInFolder, Me.MenuItem15, Me.mnuConvertARFFintoCrossValidation, Me.mnuConvertARFFintoCrossValidationInformationGain, Me.mnuReplaceEvalFilesWithOtherFile, Me.mnuMakeCrossValidationForSubsumed, Me.MenuItem12, Me.mnuConvertArffToSVMlight, Me.mnuConvertAllArffToSVMlight, Me.mnuConvertArffBatchToSVMLightBatch, Me.MenuItem16, Me.mnuSummariseCrossValidationPairsResults, Me.mnuSummariseCrossValidationPairsResultsTables, Me.mnuSummariseCrossValidationPairsResultsSVMLight, Me.MenuItem34, Me.mnuRenameAndCopyResultsFiles, Me.mnuSummariseMLAccuracyFromSummaryResults, Me.mnuSummariseMLAccuracyFromRawResults, Me.mnuSummariseMLAccuracyFromRawResultsAll, Me.mnuAverageSummariseMLAccuracyFromRawResultsAll, Me.mnuCalculate95ConfIntervalByMethod, Me.MenuItem19, Me.mnuCountWordsAndChars, Me.MenuItem23, Me.MenuItem33, Me.mnuCalculate95CIForColsInFile, Me.MenuItem37, Me.mnuSplitPlainTextFileIntoKRandomNfolds})
         Me.MenuItem11.Text = "Data &Mining"
         '
         'mnuExportForDataMining
@@ -926,10 +926,10 @@ Partial Class frmSentiStrengthMain
         Me.mnuConvertAllArffToSVMlight.Index = 33
         Me.mnuConvertAllArffToSVMlight.Text = "Convert *all* ARFF files in folder to SVMLight multi-class input files"
         '
-        'mnuConvertArffBatchToSVMLigthBatch
+        'mnuConvertArffBatchToSVMLightBatch
         '
-        Me.mnuConvertArffBatchToSVMLigthBatch.Index = 34
-        Me.mnuConvertArffBatchToSVMLigthBatch.Text = "Convert ARFF Batch File to SVMLight Batch File Plus All Files"
+        Me.mnuConvertArffBatchToSVMLightBatch.Index = 34
+        Me.mnuConvertArffBatchToSVMLightBatch.Text = "Convert ARFF Batch File to SVMLight Batch File Plus All Files"
         '
         'MenuItem16
         '

@@ -58,7 +58,7 @@ Partial Public Class frmSentiStrengthMain
             If bSVMlightOutputFiles Then
                 If MsgBox("Run SVM light on all the files created now? First copy the two SVMLight multiclass programs to the location of this program" & vbCrLf & System.Windows.Forms.Application.StartupPath & vbCrLf & DataMining.sgSVMLightLearnCommand & vbCrLf & DataMining.sgSVMLightClassifyCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
             Else
-                If MsgBox("Run WekaMachineLearning all the files created now? WekaMachineLearning must be in the following location " & vbCrLf & System.Windows.Forms.Application.StartupPath & DataMining.sgWkaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
+                If MsgBox("Run WekaMachineLearning all the files created now? WekaMachineLearning must be in the following location " & vbCrLf & System.Windows.Forms.Application.StartupPath & DataMining.sgWekaMachineLearningCommand, MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes Then bRunSVMlight = True
             End If
 
             Me.Cursor = Cursors.WaitCursor

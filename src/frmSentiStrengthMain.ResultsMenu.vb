@@ -180,7 +180,7 @@ Partial Public Class frmSentiStrengthMain
                 If iProbCol < 1 Or iCatCol < 1 Then Exit Sub
             End If
             iCount = i_ReadProbabilityCategoryList(sFile, iProbCol, iCatCol, fProbs, iCats)
-            iCorrect = i_FindMidProbabilitysForCategoryProbabilityList(fProbs, iCats, 1, iCount, s_ChopFileNameExtension(sFile) & " categories.txt", s_ChopFileNameExtension(sFile) & " predictions.txt")
+            iCorrect = i_FindMidProbabilitiesForCategoryProbabilityList(fProbs, iCats, 1, iCount, s_ChopFileNameExtension(sFile) & " categories.txt", s_ChopFileNameExtension(sFile) & " predictions.txt")
             MsgBox(iCorrect & " of " & iCount & " correct classifications", , sFile)
         End If
     End Sub

@@ -444,7 +444,7 @@ Partial Public Class frmSentiStrengthMain
             Me.Cursor = Cursors.WaitCursor
             Dim sPreviousText As String = Me.Text
             Me.Text = "Working..."
-            Call CorrelationBeweenFeaturesAndClass(sInputFile, sOutputFile)
+            Call CorrelationBetweenFeaturesAndClass(sInputFile, sOutputFile)
             Me.Cursor = Cursors.Default
             Me.Text = sPreviousText
             Beep()

@@ -127,7 +127,7 @@ Partial Public Class frmSentiStrengthMain
     Friend WithEvents mnuSetDuplicateLetters As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCorrectRepeatedLetters As System.Windows.Forms.MenuItem
     Friend WithEvents mnuConvertArffToSVMlight As System.Windows.Forms.MenuItem
-    Friend WithEvents mnuConvertArffBatchToSVMLigthBatch As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuConvertArffBatchToSVMLightBatch As System.Windows.Forms.MenuItem
     Friend WithEvents mnuSummariseCrossValidationPairsResultsSVMLight As System.Windows.Forms.MenuItem
     Friend WithEvents mnuConvertAllArffToSVMlight As System.Windows.Forms.MenuItem
     Friend WithEvents mnuConvertARFFintoCrossValidationInformationGain As System.Windows.Forms.MenuItem

@@ -245,7 +245,7 @@ Public Function f_FindMidProbabilityOfCategoryProbabilityList(ByRef iCut As Inte
     End If
 End Function
 
-Public Function i_FindMidProbabilitysForCategoryProbabilityList(ByRef fProbs() As Single, ByRef iCats() As Integer, ByVal iLower As Integer, ByVal iUpper As Integer, ByRef sCategories As String, ByRef sPredictions As String) As Integer
+Public Function i_FindMidProbabilitiesForCategoryProbabilityList(ByRef fProbs() As Single, ByRef iCats() As Integer, ByVal iLower As Integer, ByVal iUpper As Integer, ByRef sCategories As String, ByRef sPredictions As String) As Integer
 
     'Goes through the probabilities for different categories, finds the mid points, outputs the optimum cutpoint for the probability chart.
     'Also classifies using the cutoffs

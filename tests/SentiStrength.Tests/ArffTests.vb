@@ -60,7 +60,7 @@ Public Class ArffTests
         Dim sIG() As String = File.ReadAllLines(sIn & ".ig")
         Assert.Contains("1.000000" & vbTab & "@attribute good numeric", sIG)
         Assert.Contains("0.918296" & vbTab & "@attribute happy numeric", sIG)
-        CorrelationBeweenFeaturesAndClass(sIn, sIn & ".cor")
+        CorrelationBetweenFeaturesAndClass(sIn, sIn & ".cor")
         Dim sCor() As String = File.ReadAllLines(sIn & ".cor")
         Assert.Contains("0.962250" & vbTab & "@attribute good numeric", sCor)
         Assert.Contains("-0.962250" & vbTab & "@attribute bad numeric", sCor)

@@ -113,7 +113,7 @@ Public Class CrossValidationTests
         Dim sArff As String = MakeArff()
         Dim sFolder As String = Path.GetDirectoryName(sArff)
         File.Copy(sArff, Path.Combine(sFolder, "e.arff"))
-        Dim sBatch As String = TempFile(sgWkaMachineLearningCommand & "pre arffTrain ""data.arff"" arffEval ""e.arff"" results ""all_results.txt""" & vbLf & vbLf, "w.bat")
+        Dim sBatch As String = TempFile(sgWekaMachineLearningCommand & "pre arffTrain ""data.arff"" arffEval ""e.arff"" results ""all_results.txt""" & vbLf & vbLf, "w.bat")
         File.Move(sBatch, Path.Combine(sFolder, "w.bat"))
         Dim sOldFolder As String = CurDir()
         ChDir(sFolder)

@@ -127,11 +127,11 @@ Public Class ResultsTests
     End Sub
 
     <Fact>
-    Sub FindMidProbabilitysForCategoryProbabilityList_CutsAndClassifies()
+    Sub FindMidProbabilitiesForCategoryProbabilityList_CutsAndClassifies()
         Dim sFile As String = TempFile("")
         Dim fProbs() As Single = {0, 0.6, 0.1, 0.9, 0.3, 0.2, 0.7}
         Dim iCats() As Integer = {0, 2, 1, 3, 1, 2, 3}
-        Assert.Equal(4, i_FindMidProbabilitysForCategoryProbabilityList(fProbs, iCats, 1, 6, sFile & ".cat", sFile & ".pred"))
+        Assert.Equal(4, i_FindMidProbabilitiesForCategoryProbabilityList(fProbs, iCats, 1, 6, sFile & ".cat", sFile & ".pred"))
         Assert.Equal(New String() {"Category" & vbTab & "Cut" & vbTab & "MinProb [add a bit]", "1" & vbTab & "1" & vbTab & "0.1", "2" & vbTab & "2" & vbTab & "0.2", "3" & vbTab & "6" & vbTab & "0.9"}, File.ReadAllLines(sFile & ".cat"))
     End Sub
 
