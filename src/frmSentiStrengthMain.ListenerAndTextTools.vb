@@ -357,8 +357,8 @@ Partial Public Class frmSentiStrengthMain
         sLine = srRaw.ReadLine 'First line of data
         While Not sLine Is Nothing
             ' Blank lines, and lines without the text column, are dropped, not copied to the output.
-            If sLine <> "" AndAlso UBound(sLine.Split(vbTab)) >= iTextCol Then
-                astrAll = sLine.Split(vbTab)
+            astrAll = sLine.Split(vbTab)
+            If sLine <> "" AndAlso UBound(astrAll) >= iTextCol Then
 
                 'deal with any internal double spaces
                 If astrAll(iTextCol).IndexOf("  ") >= 0 Then astrAll(iTextCol) = astrAll(iTextCol).Replace("  ", " ")
@@ -467,8 +467,8 @@ Partial Public Class frmSentiStrengthMain
         Dim iLineNum As Integer
         While Not sLine Is Nothing
             ' Blank lines, and lines without a third column, get no file.
-            If sLine <> "" AndAlso UBound(sLine.Split(vbTab)) >= 2 Then
-                astrAll = sLine.Split(vbTab)
+            astrAll = sLine.Split(vbTab)
+            If sLine <> "" AndAlso UBound(astrAll) >= 2 Then
                 'make new filename
                 iLineNum += 1
                 Dim sw As New IO.StreamWriter(s_ChopFileNameExtension(sInputFile) & "_" & iLineNum & ".txt")
